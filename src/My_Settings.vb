@@ -1,0 +1,5 @@
+Partial Friend Class My_Settings
+    Inherits My_Settings_BASE
+
+
+End Class

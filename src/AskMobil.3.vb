@@ -1,8 +1,6 @@
 Partial Class AskMobil
     Inherits System.Windows.Forms.Form
 
-    Public Property CKCOMBO_INPUT As Integer
-
     Private Sub Set_ChekList_Data_at_Load()
         Set_ChekList_Data_CCN()
         Set_ChekList_Data_CRC()

@@ -1,6 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports System.String
 
 Module COILS_Module1_2012
 

@@ -308,7 +308,7 @@ Partial Class CalcGrid
     ''' </summary>
     Private Sub PDF2_Insert_Image()
         Dim STokenToShow_SIZE_PERC As Integer
-        Dim bLogo As Drawing.Bitmap = Nothing
+        Dim bLogo As System.Drawing.Bitmap = Nothing
         STokenToShow_SIZE_PERC = 25 'DEFAULT PERCENTAGE
         a = ""
         If IsUser("ZENVORO") Then
@@ -359,12 +359,12 @@ Partial Class CalcGrid
             If istream Is Nothing Then
                 Exit Sub
             Else
-                bLogo = New Drawing.Bitmap(istream)
+                bLogo = New System.Drawing.Bitmap(istream)
             End If
         ElseIf bLogo Is Nothing Then 'CARICAMENTO DELL'IMMAGINE DISPONIBILE NEL PATH INDICATO
             If a = "" Then Exit Sub
             If Dir(a) = "" Then Exit Sub
-            bLogo = New Drawing.Bitmap(a)
+            bLogo = New System.Drawing.Bitmap(a)
         End If
         Dim Aspect_Ratio As Single = bLogo.Height / bLogo.Width
         Dim options As PdfImageControl = New PdfImageControl()
@@ -533,10 +533,10 @@ Partial Class CalcGrid
             Dim StrYRestart_Int As Single = PDF_Y + 0.5
             Call Contents.DrawText(StrXRestart_Int, StrYRestart_Int, 0.6, 0, 0, 0, TextBoxJustify.Left, box, Page)
             'AGGIUNTA DELL'IMMAGINE
-            Dim bLogo As Drawing.Bitmap = Nothing
+            Dim bLogo As System.Drawing.Bitmap = Nothing
             a = "PELNEDOR.CARRIER EUROVENT Verde2.jpg"
             Dim istream As IO.Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(a)
-            bLogo = New Drawing.Bitmap(istream)
+            bLogo = New System.Drawing.Bitmap(istream)
             If bLogo IsNot Nothing Then
                 Dim Aspect_Ratio As Single = bLogo.Height / bLogo.Width
                 Dim options As PdfImageControl = New PdfImageControl()
@@ -583,7 +583,7 @@ Partial Class CalcGrid
     ''' </summary>
     Private Sub SAVE_FILE(ByRef a As String)
         Dim istream As IO.Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(a)
-        Dim Graphic = New Drawing.Bitmap(istream)
+        Dim Graphic = New System.Drawing.Bitmap(istream)
         a = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\DRAWING.JPG"
         Graphic.Save(a, System.Drawing.Imaging.ImageFormat.Jpeg)
     End Sub

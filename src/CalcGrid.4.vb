@@ -53,7 +53,7 @@ Partial Friend Class CalcGrid
                                 ReducedImage.Height + 1)
             Dim ImageByteArray As Byte()
             Using ms As New System.IO.MemoryStream()
-                ReducedImage.Save(ms, Drawing.Imaging.ImageFormat.Bmp)
+                ReducedImage.Save(ms, System.Drawing.Imaging.ImageFormat.Bmp)
                 ms.Close()
                 ' MemoryStream.ToArray still returns the written bytes after Close, so closing
                 ' first does not lose the image.

@@ -95,7 +95,7 @@ Friend Class MyCheckedListBox : Inherits CheckedListBox
         End If
     End Sub
 
-    Default Public Property MyItemType(ByVal idx As Integer) As MyItemTypeEnum
+    Default Public Property Item(ByVal idx As Integer) As MyItemTypeEnum
         Get
             Return CType(xMyItemType(idx), MyItemTypeEnum)
         End Get

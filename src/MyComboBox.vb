@@ -43,7 +43,7 @@ Friend Class MyComboBox : Inherits System.Windows.Forms.ComboBox
             ' For example, items of height 20, 15 and 15 give 3+20+15+15 = 53 pixels.
             iHeightTmp = 3
             For i = 0 To Me.Items.Count - 1
-                ' Every item needs a height set through My_Items_Height first.
+                ' Every item needs a height set through ItemHeight first.
                 iHeightTmp += x_My_Items_Height(i)
             Next
             ' The list keeps its current position and takes DropDownWidth. The flags leave z-order
@@ -61,14 +61,14 @@ Friend Class MyComboBox : Inherits System.Windows.Forms.ComboBox
         MyBase.OnDropDownClosed(e)
     End Sub
 
-    Default Friend Property My_Items_Height(ByVal Index As Short) As Integer
+    Default Friend Overloads Property ItemHeight(ByVal Index As Short) As Integer
         Get
             If x_My_Items_Height Is Nothing _
             OrElse Index > UBound(x_My_Items_Height) Then
                 ' Unset indexes read as 0.
-                My_Items_Height = 0
+                ItemHeight = 0
             Else
-                My_Items_Height = x_My_Items_Height(Index)
+                ItemHeight = x_My_Items_Height(Index)
             End If
         End Get
         Set(ByVal value As Integer)

@@ -1,5 +1,7 @@
+Namespace My
 Partial Friend Class My_Settings
     Inherits My_Settings_BASE
 
 
 End Class
+End Namespace

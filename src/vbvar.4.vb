@@ -117,15 +117,15 @@ Partial Module vbvar
 
             ' Pumps messages for one second before closing and again before quitting, so Word
             ' finishes pending work while the form stays responsive.
-            Dim Time As Double = Timer + 1
-            While (Timer < Time)
+            Dim Time As Double = DateAndTime.Timer + 1
+            While (DateAndTime.Timer < Time)
                 System.Windows.Forms.Application.DoEvents()
             End While
             Dim SaveChanges As Integer = 0
             ThisDocument.Close(SaveChanges)
 
-            Time = Timer + 1
-            While (Timer < Time)
+            Time = DateAndTime.Timer + 1
+            While (DateAndTime.Timer < Time)
                 System.Windows.Forms.Application.DoEvents()
             End While
             Dim Do_Not_Save_Changes As Integer = 0

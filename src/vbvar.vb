@@ -447,15 +447,6 @@ Partial Module vbvar
             End If
         End If
     End Function
-    Public Enum OUT_TYPE
-        SCREEN
-        PRINTER
-        WORD
-        EXCEL
-        PDF
-        PDF2
-        DOCX
-    End Enum
     Dim OutType As OUT_TYPE
     Dim TextBox As System.Windows.Forms.RichTextBox
     ''' <summary>
@@ -475,14 +466,12 @@ Partial Module vbvar
 120:    USE_TABS = False
 130:    System.Windows.Forms.Application.DoEvents()
 140:    Dim RetVal As String
-150:    If OutType = OUT_TYPE.SCREEN Then
+150:    If OutType = OUT_TYPE.rtf_BOX Then
 160:        TextBox = OfferShow.Rich_Text
 170:    ElseIf OutType = OUT_TYPE.PDF2 Then
 190:    ElseIf OutType = OUT_TYPE.DOCX Then
 200:        DOCX_START()
 210:    Else
-220:        If OutType = OUT_TYPE.PRINTER Then
-230:        Else
 240:            Word_VerifyVersion(Application)
 250:            If WordUnavailableMsg <> "" Then
 260:                MsgBox(WordUnavailableMsg, vbCritical)
@@ -493,7 +482,6 @@ Partial Module vbvar
 310:            Update_PROGRESS_OF_CALC(RetVal)
 320:            System.Windows.Forms.Application.DoEvents()
 330:            WORD_START_DOC()
-340:        End If
 350:    End If
 370:    SaveActualPos = ActualPos
 390:    SelFontName = SelFontNameProp
@@ -513,7 +501,7 @@ Partial Module vbvar
 590:    PrintUserData()
 620:    F = "\"
 870:    SendPrn()
-880:    If OutType = OUT_TYPE.SCREEN Then
+880:    If OutType = OUT_TYPE.rtf_BOX Then
 890:        Exit Sub
 900:    Else
 910:        If OutType = OUT_TYPE.PDF2 Then

@@ -41,8 +41,8 @@ Module A_MELREMEX
     Public MELREMEX_START_ROW, MELREMEX_END_ROW As Integer                           ' Segnano Inizio e fine tabella , indici base 1 , limiti inclusi
     ' Definizioni Colonne in Base 0 del foglio espanso in memoria , Start Column = 0
     ' Cosi' puo' andare sull'Array espanso 0 based
-    Public Table_Col_MAG_CODE_ELLELIA As Integer                  ' Colonna Magazzino ELLELIA    da estrarre se sul file xls
-    Public Table_Col_ALFA_SIGLA_ELLELIA As Integer          ' Colonna Codice Alfa di ELLELIA   da estrarre se sul file xls
+    Public Table_Col_MAG_CODE_SAB As Integer                  ' Colonna Magazzino ELLELIA    da estrarre se sul file xls
+    Public Table_Col_ALFA_SIGLA_SAB As Integer          ' Colonna Codice Alfa di ELLELIA   da estrarre se sul file xls
     Public Table_Col_ALFA_SIGLA_MELREMEX As Integer          ' Colonna Codice Alfa MELREMEX   da estrarre se sul file xls
     Public Table_Col_DESCR As Integer                    ' Colonna Descrizione in inglese       da estrarre se sul file xls   
     Public Table_Col_Price As Integer                    ' Colonna Prezzo       da estrarre se sul file xls
@@ -592,8 +592,8 @@ Module A_MELREMEX
         ' Offsets are measured from MELREMEX_START_COL so they index the in-memory table, whose
         ' first column is 0. For CVP, start column B with magazine code B gives 0, and description
         ' column E gives 3.
-        Table_Col_MAG_CODE_ELLELIA = Col_Idx_Base1(MELREMEX_Col_MAG_CODE_ELLELIA) - t1
-        Table_Col_ALFA_SIGLA_ELLELIA = Col_Idx_Base1(MELREMEX_Col_ALFA_SIGLA_ELLELIA) - t1
+        Table_Col_MAG_CODE_SAB = Col_Idx_Base1(MELREMEX_Col_MAG_CODE_ELLELIA) - t1
+        Table_Col_ALFA_SIGLA_SAB = Col_Idx_Base1(MELREMEX_Col_ALFA_SIGLA_ELLELIA) - t1
         Table_Col_ALFA_SIGLA_MELREMEX = Col_Idx_Base1(MELREMEX_Col_ALFA_SIGLA_MELREMEX) - t1
         Table_Col_DESCR = Col_Idx_Base1(MELREMEX_Col_DESCR) - t1
 

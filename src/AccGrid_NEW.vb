@@ -550,7 +550,7 @@ GestError:
         InitializeComponent()
     End Sub
 
-    Private Sub OPENXML_FillData_NEW()
+    Friend Sub OPENXML_FillData_NEW()
         Dim mag_cod_line As String
         Dim sigla_type_line As String
         Dim descr_line As String

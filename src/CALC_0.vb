@@ -382,4 +382,8 @@ Module CALC_0
             FattSicu = FattSicu * WTAB_DATITEC2.CFF_FACTORS(mdIdx).Fc
         End If
     End Sub
+    ' Certification run that replaces COIL_CALC and the reratings ("<ARICERT>" on the command line).
+    Public Sub ARI_CERT()
+        Throw New NotImplementedException()
+    End Sub
 End Module

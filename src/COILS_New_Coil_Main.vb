@@ -461,7 +461,7 @@ Module COILS_New_Coil_Main
         ' This runs before the NR and error exits, so ARI is reset even when no calculation
         ' follows.
         PELNEDOR.COILS_AriDataTyp_2012.ARI.Initialize()
-        Dim Local_ActualPos As Int64, CurrInp As PELNEDOR.PUBLIC_DEFS.In_Str
+        Dim Local_ActualPos As Int64, CurrInp As PELNEDOR.PUBLIC_DEFS.InpDatEachUnit
 
         Local_ActualPos = PELNEDOR.PUBLIC_DEFS.ActualPos
         CurrInp = PELNEDOR.PUBLIC_DEFS.inp(Local_ActualPos)
@@ -649,7 +649,7 @@ Module COILS_New_Coil_Main
         PELNEDOR.COILS_Module1_2012.OutData.Info1 = ""
         PELNEDOR.COILS_AriDataTyp_2012.ARI.PERM.User = "GARLAVIA"
 
-        COILS_Module1_2012.Garlavia(COILS_Module1_2012.InData, COILS_Module1_2012.OutData)
+        COILS_Module1_2012.Faco(COILS_Module1_2012.InData, COILS_Module1_2012.OutData)
 
         ' An er text starting with "WARNING" (any case) still lets results through. Any other text
         ' zeroes P and PSE and exits before DpwMultipliers. In that case dpw, TU, QW,

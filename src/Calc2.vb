@@ -2469,4 +2469,8 @@ Module Calc2
         Over_dBA
         UnavailableCoilModel
     End Enum
+    ''' <summary>Repeats the selection with the external pressure adapted to the airflow (ResaMax = -3, MainProg phase 64).</summary>
+    Public Sub calc_with_corrected_ext_press()
+        Throw New NotImplementedException()
+    End Sub
 End Module

@@ -78,4 +78,65 @@ Partial Friend Class CalcGrid
     Public Sub New()
         InitializeComponent()
     End Sub
+
+    Public Property SHOW_DETAILS_3SPEEDS() As Boolean
+        Get
+            Return x_SHOW_DETAILS_3SPEEDS
+        End Get
+        Set(ByVal value As Boolean)
+            x_SHOW_DETAILS_3SPEEDS = value
+        End Set
+    End Property
+
+    Private Sub InitializeComponent()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SetPseudoColWidths()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DoPrint(ByVal n As Short)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_EXPORT_ON_Click()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DO_SORT()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub FillData()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SetInitialOrder()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PrintOneLin0()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PRINT_OPT_DATS()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub Def_Widths_of_Strings_in_Columns()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PRINT_TABLE_VALUES()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SelectExportFile(ByVal filter As String)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub OPEN_APPLICATION_TO_SHOW_FILE(ByVal FileType As String)
+        Throw New NotImplementedException()
+    End Sub
 End Class

@@ -418,4 +418,8 @@ Friend Class OfferShow
 
     End Sub
 
+    Private Sub PDF2_EXPORT_OFFER()
+        Throw New NotImplementedException()
+    End Sub
+
 End Class

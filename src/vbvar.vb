@@ -612,4 +612,211 @@ Partial Module vbvar
     Dim Start_Row As Integer
     Dim End_Row As Integer
 
+
+    Private Property PDF_Y() As Single
+        Get
+            Return x_PDF_Y
+        End Get
+        Set(ByVal value As Single)
+            x_PDF_Y = value
+        End Set
+    End Property
+
+    Private Property ActualModelName_1speed() As String
+        Get
+            Return x_ActualModelName_1speed
+        End Get
+        Set(ByVal value As String)
+            x_ActualModelName_1speed = value
+        End Set
+    End Property
+
+    ' Splits u into the caption F and the format u (ab.SplitNameAndCode).
+    Private Sub Split_Text()
+        Call New ab().SplitNameAndCode()
+    End Sub
+
+    Private Sub SendPrn()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PrintAll()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub Print2()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PrtOpDat()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PrtOneDescr()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub ModelDescr()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub ModelDescrQuavevel()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub ModelDescr2()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub TYPE_OFFERED_PRODUCT_LINE()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub Insert_Separation_Line()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub WRAP_TEXT()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SelectionFontChangeName()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SelectionIndent()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub FindIfCommonDescr()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub Find_DRAWING_To_Print()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PrintUserData()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SetDataOfOnePos()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SetDataOfOneSpeed()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub TRASFDATA()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SetVarOneSpeed()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub GiveAirFlow()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_Add_Picture()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_PAGE_BREAK()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_Commit_TextBox()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_CREATE_TEXTBOX()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_Create_TABLE()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_Table_Draw_Row()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_END_DOC()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_PrtPrez()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_PrintDatiTec()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_START()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_END_DOC()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_Add_Picture()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_PAGE_BREAK()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_REFINE_TABLE()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_PrtPrez()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_PrintDatiTec()
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PRINT_TABLE_ROW(ByVal Text As String, ByVal NumOfCols As Integer)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SetTabStops_RTFBox(ByVal ParamArray TabPos() As Single)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub SelectionFontBold(ByVal Bold As Boolean)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub Give_Connections(ByRef Caption As String, ByRef Text As String, ByRef Caption_R As String, ByRef Text_R As String)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub PDF2_SET_TABLE_COLUMNS(ByVal Cols() As Single, ByVal Align() As Integer)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Sub DOCX_TypeText(ByVal Text As String)
+        Throw New NotImplementedException()
+    End Sub
+
+    Private Function SCELTA() As Boolean
+        Throw New NotImplementedException()
+    End Function
+
+    Private Function EXT_PRESS_VAL() As Single
+        Throw New NotImplementedException()
+    End Function
+
+    Private Function Speed_Range_Names_in_input_2(ByVal Short_Names As Boolean) As String
+        Throw New NotImplementedException()
+    End Function
 End Module

@@ -1,0 +1,3 @@
+Public Class What_Lang
+    Inherits System.Windows.Forms.Form
+End Class

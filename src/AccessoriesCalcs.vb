@@ -6,20 +6,23 @@ Module AccessoriesCalcs
     Public AcsorySIGLA(1000) As String                      ' type code of each row (1-based)
     Public Why_Not_Included(1000) As String                 ' by accessory number: "OK" when listed
 
+    ' Clears the accessory selection of the current position.
     Public Sub Initialize_AccSelected()
-        Throw New NotImplementedException()
+        Initialize_AccSelected2(inp(ActualPos))
     End Sub
 
+    ' Clears the accessory selection of a position read from an older project file.
     Public Sub Initialize_AccSelected2(ByRef Unit As InpDatEachUnit)
-        Throw New NotImplementedException()
+        ReDim Unit.AccSelected(1000)
     End Sub
 
     Public Sub Initialize_AccSelected3(ByRef Unit As InpDatEachUnit)
-        Throw New NotImplementedException()
+        Initialize_AccSelected2(Unit)
     End Sub
 
+    ' Gives a position read from a project file its full accessory slots.
     Public Sub SET_LENGTH_AccSelected(ByRef Unit As InpDatEachUnit)
-        Throw New NotImplementedException()
+        ReDim Preserve Unit.AccSelected(1000)
     End Sub
 
     Public Sub Set_Accessory_Pieces(ByVal AccNum As Integer, ByVal Pieces As Short)

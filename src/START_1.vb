@@ -23,7 +23,7 @@ Partial Friend Class START
     Private Const Lingua As Short = 4
 #End Region
     Private Sub ST_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-
+        FCS_GARREREL.CloseSplash()
         Loads()
         Dim Dist As Single
         Dist = 10

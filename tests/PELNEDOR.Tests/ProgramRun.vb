@@ -1,0 +1,94 @@
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports PELNEDOR
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program once from its start (MainProg.Main, as the main form FCS_GARREREL runs it)
+''' on a UI thread of its own, and lets each test use it as a user would, starting at the START
+''' page: each step waits for a window of its type and acts on it. Message boxes are answered with
+''' their first button and their texts kept in Messages. When a test's steps are done, the page on
+''' top is closed with PressedKey -10, the program's restart key, so the next test again finds the
+''' START page. ExitProg, which ends the process, is never reached.
+''' </summary>
+Friend Module ProgramRun
+    Public Messages As New List(Of String)
+
+    Public Class RunStep
+        Public WindowType As Type
+        Public Act As Action(Of Form)
+    End Class
+
+    ''' <summary>A step for the next window of type T.</summary>
+    Public Function Page(Of T As Form)(act As Action(Of T)) As RunStep
+        Return New RunStep With {.WindowType = GetType(T), .Act = Sub(f) act(DirectCast(f, T))}
+    End Function
+
+    Private UiThread As Thread
+    Private Steps As New Queue(Of RunStep)
+    Private Pending As Boolean
+    Private Failure As Exception
+
+    Public Sub Run(ParamArray script As RunStep())
+        SyncLock Steps
+            Messages.Clear()
+            Failure = Nothing
+            For Each s In script
+                Steps.Enqueue(s)
+            Next
+            Pending = True
+        End SyncLock
+        If UiThread Is Nothing Then
+            UiThread = New Thread(AddressOf ProgramThread) With {.IsBackground = True}
+            UiThread.SetApartmentState(ApartmentState.STA)
+            UiThread.Start()
+        End If
+        Dim limit = DateTime.Now.AddMinutes(3)
+        Do While Pending AndAlso UiThread.IsAlive AndAlso DateTime.Now < limit
+            Thread.Sleep(100)
+        Loop
+        If Failure IsNot Nothing Then Throw New Exception("program run failed", Failure)
+        If Pending Then Throw New TimeoutException("the program did not come back to the START page")
+    End Sub
+
+    Private Sub ProgramThread()
+        Dim busy As Boolean = False
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 150}
+        AddHandler timer.Tick,
+            Sub()
+                Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(w) w.Visible)
+                If f Is Nothing OrElse busy OrElse Not Pending Then Exit Sub
+                If f.GetType().Name = "MessageBoxForm" Then
+                    Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                    CType(f.GetType().GetField("buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button())(0).PerformClick()
+                ElseIf Steps.Count > 0 Then
+                    If Not Steps.Peek().WindowType.IsInstanceOfType(f) Then Exit Sub
+                    Dim s As RunStep = Steps.Dequeue()
+                    busy = True
+                    f.BeginInvoke(New MethodInvoker(
+                        Sub()
+                            busy = False
+                            Try
+                                s.Act(f)
+                            Catch ex As Exception
+                                Failure = ex
+                                Steps.Clear()
+                            End Try
+                        End Sub))
+                ElseIf TypeOf f Is START Then
+                    Pending = False
+                ElseIf f.Modal Then
+                    Parm.PressedKey = -10
+                    f.Close()
+                End If
+            End Sub
+        timer.Start()
+        Try
+            MainProg.Main()
+        Catch ex As Exception
+            Failure = ex
+        End Try
+    End Sub
+End Module

@@ -26,6 +26,15 @@ Friend Module ProgramRun
         Return New RunStep With {.WindowType = GetType(T), .Act = Sub(f) act(DirectCast(f, T))}
     End Function
 
+    ''' <summary>A step that picks option n (0 new, 1 open, 2 revise, 3 user data, 4 language) of the START page.</summary>
+    Public Function StartOption(n As Integer) As RunStep
+        Return Page(Of START)(
+            Sub(f)
+                CType(f.Controls.Find("Option0" & n, True)(0), RadioButton).Checked = True
+                f.CmdNEXT.PerformClick()
+            End Sub)
+    End Function
+
     Private UiThread As Thread
     Private Steps As New Queue(Of RunStep)
     Private Pending As Boolean
@@ -55,12 +64,15 @@ Friend Module ProgramRun
 
     Private Sub ProgramThread()
         Dim busy As Boolean = False
+        Dim answered As Form = Nothing
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 150}
         AddHandler timer.Tick,
             Sub()
                 Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(w) w.Visible)
                 If f Is Nothing OrElse busy OrElse Not Pending Then Exit Sub
+                If f Is answered Then Exit Sub
                 If f.GetType().Name = "MessageBoxForm" Then
+                    answered = f
                     Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                     CType(f.GetType().GetField("buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button())(0).PerformClick()
                 ElseIf Steps.Count > 0 Then

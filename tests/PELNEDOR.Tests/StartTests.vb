@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Windows.Forms
 Imports PELNEDOR
 
@@ -10,5 +11,68 @@ Public Class StartTests
                 Assert.True(f.Option04.Visible)
                 Assert.Equal("CRR", FC(3).Model)
             End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub User_data_refuses_a_missing_required_field_then_is_saved_and_shown_again()
+        Dim phoneLabel As String = ""
+        ProgramRun.Run(StartOption(3),
+            Page(Of UserData)(
+                Sub(f)
+                    f.TextNome.Text = "Anna"
+                    f.TextCognome.Text = "Rossi"
+                    f.TextSocieta.Text = "Studio Rossi"
+                    f.TextEmail.Text = "anna@example.org"
+                    f.TextTelefono.Text = ""
+                    phoneLabel = f.LabelTelefono.Text
+                    f.Cmd11.PerformClick()
+                End Sub),
+            Page(Of UserData)(
+                Sub(f)
+                    f.TextTelefono.Text = "0123 456"
+                    f.Cmd11.PerformClick()
+                End Sub))
+        Assert.Equal({"Dare un valore per: " & phoneLabel}, ProgramRun.Messages.Distinct())
+        Dim config = File.ReadAllText(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\PELNEDOR_OEM4.exe\CONFIG.XML")
+        Assert.Contains("<value>0123 456</value>", config)
+
+        NotDLL.My_Settings.Load_Defaults()
+        NotDLL.My_Settings.Load()
+        ProgramRun.Run(StartOption(3),
+            Page(Of UserData)(
+                Sub(f)
+                    Assert.Equal("Anna", f.TextNome.Text)
+                    f.Cmd11.PerformClick()
+                End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub A_language_chosen_in_What_Lang_changes_the_screen_texts()
+        Dim english As String = "", italian As String = ""
+        ProgramRun.Run(
+            Page(Of START)(Sub(f) english = f.Option00.Text), StartOption(4),
+            Page(Of What_Lang)(
+                Sub(f)
+                    f.LstLang.SelectedItem = "Italian"
+                    f.CmdOK.PerformClick()
+                End Sub),
+            Page(Of START)(Sub(f) italian = f.Option00.Text), StartOption(4),
+            Page(Of What_Lang)(
+                Sub(f)
+                    f.LstLang.SelectedItem = "English"
+                    f.CmdOK.PerformClick()
+                End Sub))
+        Assert.NotEqual(english, italian)
+        Assert.Equal(1, NotDLL.My_Settings.TextField)
+    End Sub
+
+    <Fact>
+    Public Sub New_project_opens_the_unit_input_with_one_position()
+        ProgramRun.Run(StartOption(0),
+            Page(Of AskMobil)(
+                Sub(f)
+                    Assert.Equal(1, InOff.NumOfPositions)
+                    Assert.Equal(1, ActualPos)
+                End Sub))
     End Sub
 End Class

@@ -2469,8 +2469,17 @@ Module Calc2
         Over_dBA
         UnavailableCoilModel
     End Enum
-    ''' <summary>Repeats the selection with the external pressure adapted to the airflow (ResaMax = -3, MainProg phase 64).</summary>
+    ''' <summary>
+    ''' Verification at the medium fan speed with the external pressure of the other speeds adapted
+    ''' to their air flow (ResaMax = -3, MainProg phase 64): the air flow of the medium-speed row,
+    ''' the middle of the three standard speeds, is the selection point, and the calculation is
+    ''' repeated with the entered pressure scaled to each speed's air flow (Speed_Functions).
+    ''' </summary>
     Public Sub calc_with_corrected_ext_press()
-        Throw New NotImplementedException()
+        If ymax < ymin Then Exit Sub
+        AirFlowAtSelectionPoint = Values_From_Calc((ymin + ymax) \ 2).AirFlowReal
+        Adapt_Ext_Press_With_Air_Flow = True
+        ExeCalc()
+        Adapt_Ext_Press_With_Air_Flow = False
     End Sub
 End Module

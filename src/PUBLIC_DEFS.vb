@@ -678,9 +678,10 @@ Module PUBLIC_DEFS
     Public yRaff As Short
     Public yRisc As Short
 
-    ' Text substitution applied to workbook texts for PROG_USER2 "DRAVIRIA" (WTABELLE2.vb:393).
+    ' Workbook texts of the JALRAREL tables name that brand; the DRAVIRIA build shows its own
+    ' name instead (WTABELLE2.vb:393).
     Public Function SUBST(ByVal s As String) As String
-        Throw New NotImplementedException()
+        Return Replace(s, "JALRAREL", PROG_USER2, Compare:=CompareMethod.Text)
     End Function
 
     ' Project file (.vco) records are 8000 bytes (OfferShow.WriteCalcData, NotDLL.ReadCalcData):

@@ -383,7 +383,25 @@ Module CALC_0
         End If
     End Sub
     ' Certification run that replaces COIL_CALC and the reratings ("<ARICERT>" on the command line).
+    ' The coil is rated as ARI 410 certifies it: the input COIL_CALC builds, run by the model without
+    ' the program's factors (ARI410 = 2: surface factor 1, no tolerance), with no water pressure
+    ' drop multipliers and no reratings.
     Public Sub ARI_CERT()
-        Throw New NotImplementedException()
+        COILS_New_Coil_Main.COIL_CALC(inp(ActualPos).GlycolConcIdx)
+        If P = 0 Then Exit Sub
+        With COILS_Module1_2012.InData
+            .ARI410 = 2
+            If AutoWaterFlow Or Not IsWaterTemp Then .TU = 0
+            COILS_Module1_2012.Faco(COILS_Module1_2012.InData, COILS_Module1_2012.OutData)
+            If COILS_Module1_2012.OutData.er <> "" And UCase(Left(COILS_Module1_2012.OutData.er, 7)) <> "WARNING" Then
+                P = 0 : PSE = 0 : Exit Sub
+            End If
+            P = COILS_Module1_2012.OutData.P * 860
+            If Fun = FUN_COOLING Then PSE = P * COILS_Module1_2012.OutData.RC
+            dpw = COILS_Module1_2012.OutData.w / 9.81
+            If AutoWaterFlow Or Not IsWaterTemp Then TU = .TU Else QW = COILS_Module1_2012.OutData.QW * 3600
+        End With
+        LeavingAirTemp = COILS_Module1_2012.OutData.t2
+        Condensed_water = COILS_AriDataTyp_2012.ARI.Condensed_water
     End Sub
 End Module

@@ -71,7 +71,7 @@ Module COILS_ARI41067Mdl_2012
             ' ExecAriCalc is set. In that case the defaults are kept unscaled.
             If (CBool(ARI.PA = PremDefRapp Or (ARI.ExecAriCalc And Abs(ARI.PA - PremDefRapp) < 0.26))) Then
                 BLADE = -1
-            ElseIf (PremDefRapp < 0 And ARI.PA >= Coef1sts And ARI.PA <= NPDatDef) Then
+            ElseIf (PremDefRapp < 0 And CSng(ARI.PA) >= Coef1sts And ARI.PA <= NPDatDef) Then
 
                 ' Example: with ARI.PA = 2.0, RFAT = 1.8 / 2.0 = 0.9, so HFA becomes 495 * 0.9 =
                 ' 445.5 and DpaBaseCost becomes 0.3 * 0.9 = 0.27. A larger pitch gives a smaller

@@ -418,8 +418,4 @@ Friend Class OfferShow
 
     End Sub
 
-    Private Sub PDF2_EXPORT_OFFER()
-        Throw New NotImplementedException()
-    End Sub
-
 End Class

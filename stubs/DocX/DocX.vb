@@ -3,12 +3,16 @@
 Imports W = DocumentFormat.OpenXml.Wordprocessing
 Imports DocumentFormat.OpenXml
 Imports DocumentFormat.OpenXml.Packaging
+Imports A = DocumentFormat.OpenXml.Drawing
+Imports DW = DocumentFormat.OpenXml.Drawing.Wordprocessing
+Imports PIC = DocumentFormat.OpenXml.Drawing.Pictures
 
 Namespace Novacode
 
     Public Enum Alignment
         left
         center
+        right
     End Enum
 
     Public Enum TableDesign
@@ -48,6 +52,7 @@ Namespace Novacode
 
         Private ReadOnly path As String
         Private ReadOnly body As New W.Body()
+        Private ReadOnly images As New List(Of Image)
 
         Private Sub New(path As String)
             Me.path = path
@@ -65,11 +70,25 @@ Namespace Novacode
             Return p
         End Function
 
+        ' The image (PNG or JPEG data) is stored with the document; CreatePicture places it.
+        Public Function AddImage(stream As IO.Stream) As Image
+            Dim ms As New IO.MemoryStream()
+            stream.CopyTo(ms)
+            Dim img As New Image(ms.ToArray(), "rIdImg" & (images.Count + 1))
+            images.Add(img)
+            Return img
+        End Function
+
         Public Sub Save()
             Dim b = CType(body.CloneNode(True), W.Body)
             If TypeOf b.LastChild Is W.Table Then b.AppendChild(New W.Paragraph())
             Using pkg = WordprocessingDocument.Create(path, WordprocessingDocumentType.Document)
-                pkg.AddMainDocumentPart().Document = New W.Document(b)
+                Dim main = pkg.AddMainDocumentPart()
+                main.Document = New W.Document(b)
+                For Each img In images
+                    Dim png = img.Bytes.Length > 1 AndAlso img.Bytes(0) = &H89
+                    main.AddImagePart(If(png, ImagePartType.Png, ImagePartType.Jpeg), img.Id).FeedData(New IO.MemoryStream(img.Bytes))
+                Next
             End Using
         End Sub
 
@@ -87,7 +106,7 @@ Namespace Novacode
         Public WriteOnly Property Alignment As Alignment
             Set(value As Alignment)
                 If Xml.ParagraphProperties Is Nothing Then Xml.PrependChild(New W.ParagraphProperties())
-                Xml.ParagraphProperties.Justification = New W.Justification() With {.Val = If(value = Novacode.Alignment.center, W.JustificationValues.Center, W.JustificationValues.Left)}
+                Xml.ParagraphProperties.Justification = New W.Justification() With {.Val = If(value = Novacode.Alignment.center, W.JustificationValues.Center, If(value = Novacode.Alignment.right, W.JustificationValues.Right, W.JustificationValues.Left))}
             End Set
         End Property
 
@@ -110,6 +129,23 @@ Namespace Novacode
         Public Sub Remove(trackChanges As Boolean)
             Xml.Remove()
         End Sub
+
+        Public Sub InsertPageBreakAfterSelf()
+            Xml.InsertAfterSelf(New W.Paragraph(New W.Run(New W.Break() With {.Type = W.BreakValues.Page})))
+        End Sub
+
+        ' Appends the picture inline, at its size.
+        Public Function AppendPicture(picture As Picture) As Paragraph
+            Dim cx = picture.Width * 9525L, cy = picture.Height * 9525L ' pixels at 96 dpi in EMU
+            Dim pic As New PIC.Picture(
+                New PIC.NonVisualPictureProperties(New PIC.NonVisualDrawingProperties() With {.Id = 0UI, .Name = picture.Image.Id}, New PIC.NonVisualPictureDrawingProperties()),
+                New PIC.BlipFill(New A.Blip() With {.Embed = picture.Image.Id}, New A.Stretch(New A.FillRectangle())),
+                New PIC.ShapeProperties(New A.Transform2D(New A.Offset() With {.X = 0, .Y = 0}, New A.Extents() With {.Cx = cx, .Cy = cy}), New A.PresetGeometry(New A.AdjustValueList()) With {.Preset = A.ShapeTypeValues.Rectangle}))
+            Dim inl As New DW.Inline(New DW.Extent() With {.Cx = cx, .Cy = cy}, New DW.DocProperties() With {.Id = CUInt(picture.Image.Id.Substring(6)), .Name = picture.Image.Id},
+                New A.Graphic(New A.GraphicData(pic) With {.Uri = "http://schemas.openxmlformats.org/drawingml/2006/picture"}))
+            Xml.Append(New W.Run(New W.Drawing(inl)))
+            Return Me
+        End Function
 
         Public Function InsertTableAfterSelf(rowCount As Integer, columnCount As Integer) As Table
             Dim grid As New W.TableGrid()
@@ -182,6 +218,15 @@ Namespace Novacode
             End Set
         End Property
 
+        ' A row after the last one, with a cell for each column of the table.
+        Public Function InsertRow() As Row
+            Dim tr = xml.AppendChild(New W.TableRow())
+            For Each gc In xml.GetFirstChild(Of W.TableGrid)().Elements(Of W.GridColumn)()
+                tr.Append(New W.TableCell(New W.TableCellProperties(New W.TableCellWidth() With {.Type = W.TableWidthUnitValues.Pct, .Width = (CInt(gc.Width.Value) * 5000 \ TextWidth).ToString()}), New W.Paragraph()))
+            Next
+            Return New Row(tr)
+        End Function
+
         Public Function InsertParagraphAfterSelf(text As String) As Paragraph
             Dim p As New Paragraph(xml.InsertAfterSelf(New W.Paragraph()))
             If Not String.IsNullOrEmpty(text) Then p.InsertText(text)
@@ -249,6 +294,23 @@ Namespace Novacode
                 xml.TableCellProperties.Shading = New W.Shading() With {.Val = W.ShadingPatternValues.Clear, .Color = "auto", .Fill = Formatting.Hex(value)}
             End Set
         End Property
+    End Class
+
+    Public Class Image
+        Friend ReadOnly Bytes As Byte(), Id As String
+
+        Friend Sub New(bytes As Byte(), id As String)
+            Me.Bytes = bytes : Me.Id = id
+        End Sub
+
+        ' Height and width in pixels (96 per inch).
+        Public Function CreatePicture(height As Integer, width As Integer) As Picture
+            Return New Picture With {.Image = Me, .Height = height, .Width = width}
+        End Function
+    End Class
+
+    Public Class Picture
+        Friend Image As Image, Height, Width As Integer
     End Class
 
 End Namespace

@@ -83,6 +83,13 @@ Namespace PdfFileWriter
             Return lines
         End Function
 
+        ' Lines of the text laid out in the box width.
+        Public ReadOnly Property LineCount As Integer
+            Get
+                Return Layout().Count
+            End Get
+        End Property
+
         Friend ReadOnly Property Height As Double
             Get
                 Return Layout().Sum(Function(l) l.Height)

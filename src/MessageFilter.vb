@@ -11,6 +11,8 @@ Class MessageFilter
     End Function
     'Class initilization to set the message filter.
     Public Shared Sub Register()
+        ' Ole32.dll exists only on Windows; elsewhere there is no COM and no filter to set.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return
         ' Registration is per thread, so it only affects calls made from the thread that calls
         ' Register.
         Dim filter As IOleMessageFilter = New MessageFilter()
@@ -20,6 +22,7 @@ Class MessageFilter
     End Sub
     'Class release to unset the message filter.
     Public Shared Sub Revoke()
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return
         Dim oldFilter As IOleMessageFilter = Nothing
         ' Passing Nothing removes any filter from this thread.
         CoRegisterMessageFilter(Nothing, oldFilter)

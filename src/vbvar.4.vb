@@ -160,7 +160,7 @@ Partial Module vbvar
             s = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(PictureFile)
             Dim bmp As Bitmap = New Bitmap(s)
             ' AddPicture needs a file path, so embedded resources are first written out as a JPEG.
-            PictureFile = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\DRAWING.jpg"
+            PictureFile = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "DRAWING.jpg")
             bmp.Save(PictureFile, Imaging.ImageFormat.Jpeg)
         Else
             If System.IO.File.Exists(PictureFile) = False Then Exit Sub
@@ -308,7 +308,7 @@ Partial Module vbvar
                 Dim bm As Bitmap = New Bitmap(s)
                 ' This is the same file as the unit drawing. The drawing is inserted earlier in
                 ' WORD_END_DOC, so this overwrite happens after it.
-                LOGO = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\DRAWING.JPG"
+                LOGO = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "DRAWING.JPG")
                 bm.Save(LOGO, System.Drawing.Imaging.ImageFormat.Jpeg)
             End If
 

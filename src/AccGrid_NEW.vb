@@ -157,6 +157,8 @@ Friend Class AccGrid_NEW
         ' dialog.
         CmdClearAll.DialogResult = System.Windows.Forms.DialogResult.None
         Cmd_EXIT.DialogResult = System.Windows.Forms.DialogResult.None
+        Cmd_NEXT.DialogResult = System.Windows.Forms.DialogResult.None ' Mono closes on DialogResult before the Click handler sets the key
+        Cmd_BACK.DialogResult = System.Windows.Forms.DialogResult.None
 
         SetFormIcon(Me)
 
@@ -365,9 +367,9 @@ Friend Class AccGrid_NEW
             ' are zeroed only for records that were selected.
             g.Rows(ItemPos).Cells(colQ).Value = 0
 
-            If AccessoriesCalcs.IsAccSelected(AcsryRecNum) Then
+            If AccessoriesCalcs.IsAccSelected(AcsryRecNum + Accessory_SHIFT) Then
 
-                Call AccessoriesCalcs.Set_Accessory_Pieces(AcsryRecNum, 0)
+                Call AccessoriesCalcs.Set_Accessory_Pieces(AcsryRecNum + Accessory_SHIFT, 0)
 
                 g.Rows(ItemPos).Cells(ColSelection).Value = LblUnchecked.Image
 
@@ -414,7 +416,7 @@ Friend Class AccGrid_NEW
 
             If I <= 0 Then
 
-                Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(ItemPos), 0)
+                Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(ItemPos) + Accessory_SHIFT, 0)
 
                 ' A negative entry is stored as 0 and the cell is rewritten as "0".
                 If (I < 0) Then g.Rows(Rw).Cells(1).Value = Str(0)
@@ -423,7 +425,7 @@ Friend Class AccGrid_NEW
 
             Else
 
-                Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(ItemPos), I)
+                Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(ItemPos) + Accessory_SHIFT, I)
 
                 g.Rows(Rw).Cells(0).Value = LblChecked.Image
             End If
@@ -460,15 +462,15 @@ GestError:
 
         ' Any stored quantity clears the row. With none, the row gets the number of units in the
         ' position, e.g. 3 units gives quantity 3.
-        V = AccessoriesCalcs.Give_Acc_Pieces(AcsoryRecno(PhisicalItemPos))
+        V = AccessoriesCalcs.Give_Acc_Pieces(AcsoryRecno(PhisicalItemPos) + Accessory_SHIFT)
 
         If V > 0 Then
-            Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(PhisicalItemPos), 0)
+            Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(PhisicalItemPos) + Accessory_SHIFT, 0)
             g.Rows(RowIndex).Cells(1).Value = Str(0)
             g.Rows(RowIndex).Cells(0).Value = LblUnchecked.Image
         Else
             I = inp(ActualPos).NumUnit()
-            Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(PhisicalItemPos), I)
+            Call AccessoriesCalcs.Set_Accessory_Pieces(AcsoryRecno(PhisicalItemPos) + Accessory_SHIFT, I)
             g.Rows(RowIndex).Cells(1).Value = Str(I)
             g.Rows(RowIndex).Cells(0).Value = LblChecked.Image
         End If

@@ -25,29 +25,37 @@ Module AccessoriesCalcs
         ReDim Preserve Unit.AccSelected(1000)
     End Sub
 
+    ' Pieces of accessory AccNum in the current position.
     Public Sub Set_Accessory_Pieces(ByVal AccNum As Integer, ByVal Pieces As Short)
-        Throw New NotImplementedException()
+        inp(ActualPos).AccSelected(AccNum) = Pieces
     End Sub
 
     Public Function Give_Acc_Pieces(ByVal AccNum As Integer) As Short
-        Throw New NotImplementedException()
+        Return inp(ActualPos).AccSelected(AccNum)
     End Function
 
     Public Function IsAccSelected(ByVal AccNum As Integer) As Boolean
-        Throw New NotImplementedException()
+        Return Give_Acc_Pieces(AccNum) > 0
     End Function
 
+    ' Last accessory number the offer loops over: every slot for the sheet-based tables (pieces
+    ' by sheet number), the listed rows for GARRINIX (through AcsoryRecno), else the AccLins
+    ' records.
     Public Function GET_Num_Acc() As Integer
-        Throw New NotImplementedException()
+        If IS_NEW_ACC() OrElse IsUser("MELREMEX JALRAREL") Then Return UBound(inp(ActualPos).AccSelected)
+        If IsUser("GARRINIX") Then Return AccGridNumOfItems
+        Return NumAcc
     End Function
 
+    ' A new position is a copy of the previous one (AskMoreGrid) and shares its accessory array:
+    ' it gets its own copy of the pieces.
     Public Sub Set_Accessory_Pieces_for_New_Position()
-        Throw New NotImplementedException()
+        inp(ActualPos).AccSelected = inp(ActualPos).AccSelected.Clone()
     End Sub
 
-    ' Fills the old-style accessory selection without showing a grid (MainProg.ASKACSORIES).
+    ' Fills the old-style accessory selection through the grid form's own fill, without showing it.
     Public Sub AccessoriesFillData()
-        Throw New NotImplementedException()
+        My.Forms.AccGrid.FillData()
     End Sub
 
     ' Fills the new-style accessory selection through the grid form's own fill, without showing it.

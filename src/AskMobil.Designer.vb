@@ -67,7 +67,6 @@ Friend Partial Class AskMobil
 		'
 		Me.CmdBack.BackColor = System.Drawing.SystemColors.Control
 		Me.CmdBack.Cursor = System.Windows.Forms.Cursors.Default
-		Me.CmdBack.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.CmdBack.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
 		Me.CmdBack.ForeColor = System.Drawing.SystemColors.ControlText
 		Me.CmdBack.Image = My.Resources.Resources.back_large

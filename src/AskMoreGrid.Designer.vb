@@ -84,7 +84,6 @@ Partial Class AskMoreGrid
         '
         Me.Cmd_Next.BackColor = System.Drawing.SystemColors.Control
         Me.Cmd_Next.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Cmd_Next.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Cmd_Next.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Cmd_Next.Image = My.Resources.Resources.lc06300
         Me.Cmd_Next.Location = New System.Drawing.Point(745, 20)
@@ -100,7 +99,6 @@ Partial Class AskMoreGrid
         '
         Me.Cmd_Back.BackColor = System.Drawing.SystemColors.Control
         Me.Cmd_Back.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Cmd_Back.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Cmd_Back.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Cmd_Back.Image = My.Resources.Resources.back_large
         Me.Cmd_Back.Location = New System.Drawing.Point(673, 20)

@@ -38,7 +38,6 @@ Partial Class AskOffData
 		Me.SuspendLayout()
 		Me.Cmd12.BackColor = System.Drawing.SystemColors.Control
 		Me.Cmd12.Cursor = System.Windows.Forms.Cursors.Default
-		Me.Cmd12.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.Cmd12.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 		Me.Cmd12.ForeColor = System.Drawing.SystemColors.ControlText
 		Me.Cmd12.Image = My.Resources.Resources.back_large

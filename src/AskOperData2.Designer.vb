@@ -48,7 +48,6 @@ Partial Class AskOperData2
 		'
 		Me.Cmd12.BackColor = System.Drawing.SystemColors.Control
 		Me.Cmd12.Cursor = System.Windows.Forms.Cursors.Default
-		Me.Cmd12.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.Cmd12.Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
 		Me.Cmd12.ForeColor = System.Drawing.SystemColors.ControlText
 		Me.Cmd12.Image = My.Resources.Resources.back_large

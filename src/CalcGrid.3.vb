@@ -216,9 +216,9 @@ Partial Class CalcGrid
     Private Sub PDF2_EXPORT()
         OutType = 6
         Dim pd As New System.Drawing.Printing.PrintDocument()
-        If PDFVIEW = PDF_VIEW.PRINT Then
-            ' For printing, the orientation follows the default printer. DoEvents lets the radio
-            ' change take effect before it is read.
+        If PDFVIEW = PDF_VIEW.PRINT And pd.PrinterSettings.IsValid Then
+            ' For printing, the orientation follows the default printer, when there is one. DoEvents
+            ' lets the radio change take effect before it is read.
             If pd.DefaultPageSettings.Landscape Then
                 ORIEN_LANDSCAPE.Checked = True
             Else
@@ -274,7 +274,11 @@ Partial Class CalcGrid
         If PDFVIEW = PDF_VIEW.SAVE_AND_VIEW Then
             Dim pr As New Process()
             pr.StartInfo = New ProcessStartInfo(ProjArchiv)
-            pr.Start()
+            ' Without a program to show or print the PDF, the file stays written and the job ends.
+            Try
+                pr.Start()
+            Catch ex As Exception
+            End Try
         End If
         If PDFVIEW = PDF_VIEW.PRINT Then
 
@@ -288,7 +292,11 @@ Partial Class CalcGrid
             End With
             Dim pro As New System.Diagnostics.Process
             pro.StartInfo = psi
-            pro.Start()
+            Try
+                pro.Start()
+            Catch ex As Exception
+                Exit Sub
+            End Try
             ' Waits at most 20 seconds (20 × 1000 ms) for the hidden print process, then kills it
             ' if it is still running.
             For Wait_Count As Short = 1 To 20

@@ -110,7 +110,7 @@ Partial Friend Class CalcGrid
         Dim bmp As New System.Drawing.Bitmap(stream)
         ' Every brand writes to the same LOGO.jpg. Resources stored as .bmp are re-encoded as JPEG
         ' here.
-        File_Path = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\LOGO.jpg"
+        File_Path = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "LOGO.jpg")
         bmp.Save(File_Path, System.Drawing.Imaging.ImageFormat.Jpeg)
     End Sub
     Private Sub Excel_DOCX_Logo_Parameters(ByRef File_Path As String, ByRef Scale_Factor As Single)
@@ -465,7 +465,7 @@ Partial Friend Class CalcGrid
         Next
 
         For i = 0 To grd.ColumnCount - 1
-            grd.Columns(i).Width = Col_Wid(i)
+            grd.Columns(i).Width = System.Math.Max(Col_Wid(i), grd.Columns(i).MinimumWidth)
             If Col_Wid(i) < 1 Then
                 grd.Columns(i).Visible = False
             End If

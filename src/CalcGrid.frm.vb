@@ -156,7 +156,7 @@ Partial Friend Class CalcGrid
     Private Sub WORD_PRINT_FOOT_NOTE_CARRIER()
     End Sub
 
-    Private Sub DO_EXCEL_XLSX()
+    Private Sub DO_EXCEL_XLSX() Handles CmdExcel.Click
         Dim CNT As Short
         If CLICKSTOP <> 0 Then Exit Sub
         OutType = 8

@@ -873,8 +873,8 @@ Module PUBLIC_DEFS
     ' Certification texts.
     Public EUROVENT_CERTIFIED As String
     Public ProgramVersionEUROVENT As String
-    Public Certif_Message_EUROVENT As String
-    Public Certif_Link_EUROVENT As String
+    Public Certif_Message_EUROVENT As String = "The certified performances, conditions and the certification of the software must be verified at:"
+    Public Certif_Link_EUROVENT As String = "www.eurovent-certification.com"
     Public Const out_of_scope_of_Certif As String = "Out of scope of certification"
 
     ' Accessories.

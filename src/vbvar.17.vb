@@ -51,7 +51,11 @@ Partial Module vbvar
         MIO = ProjArchiv
         Dim Chiamata As New System.Diagnostics.Process()
         Chiamata.StartInfo = New System.Diagnostics.ProcessStartInfo(MIO)
-        Chiamata.Start()
+        Try
+            Chiamata.Start()
+        Catch ex As System.ComponentModel.Win32Exception
+            ' No program is associated with the file: it stays where it was written.
+        End Try
     End Sub
 
     Private Sub XLSX_PrtPrez()

@@ -1678,11 +1678,14 @@ Partial Module vbvar
         Next
         Document.CreateFile()
         If PDFVIEW = PDF_VIEW.SAVE_AND_VIEW Then
-            Process.Start(New ProcessStartInfo(ProjArchiv))
+            XLSX_SHOW_FILE()
         ElseIf PDFVIEW = PDF_VIEW.PRINT Then
             ' As the result grid's print: the "print" verb, waited for 20 seconds at most.
-            Dim Pro As Process = Process.Start(New ProcessStartInfo(ProjArchiv) With {.UseShellExecute = True, .Verb = "print", .WindowStyle = ProcessWindowStyle.Hidden, .CreateNoWindow = True})
-            If Pro IsNot Nothing AndAlso Not Pro.WaitForExit(20000) Then Pro.Kill()
+            Try
+                Dim Pro As Process = Process.Start(New ProcessStartInfo(ProjArchiv) With {.UseShellExecute = True, .Verb = "print", .WindowStyle = ProcessWindowStyle.Hidden, .CreateNoWindow = True})
+                If Pro IsNot Nothing AndAlso Not Pro.WaitForExit(20000) Then Pro.Kill()
+            Catch ex As System.ComponentModel.Win32Exception
+            End Try
         End If
     End Sub
 

@@ -9,10 +9,10 @@ Imports PELNEDOR
 ''' Runs the program once from its start (MainProg.Main, as the main form FCS_GARREREL runs it)
 ''' on a UI thread of its own, and lets each test use it as a user would, starting at the START
 ''' page: each step waits for a window of its type and acts on it. Message boxes are answered with
-''' their first button and their texts kept in Messages. When a test's steps are done and no step
-''' is still acting (a step may pump messages), the page on top is closed with PressedKey -10, the
-''' program's restart key, so the next test again finds the START page. ExitProg, which ends the
-''' process, is never reached.
+''' their first button and their texts kept in Messages. When a test's steps are done, the window
+''' on top, unless a step is still acting on it (a step may pump messages), is closed with
+''' PressedKey -10, the program's restart key, until the START page is back for the next test.
+''' ExitProg, which ends the process, is never reached.
 ''' </summary>
 Friend Module ProgramRun
     Public Messages As New List(Of String)
@@ -64,7 +64,7 @@ Friend Module ProgramRun
     End Sub
 
     Private Sub ProgramThread()
-        Dim busy As Boolean = False, acting As Integer = 0
+        Dim busy As Boolean = False, actingOn As New List(Of Form)
         Dim answered As Form = Nothing
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 150}
         AddHandler timer.Tick,
@@ -83,19 +83,19 @@ Friend Module ProgramRun
                     f.BeginInvoke(New MethodInvoker(
                         Sub()
                             busy = False
-                            acting += 1
+                            actingOn.Add(f)
                             Try
                                 s.Act(f)
                             Catch ex As Exception
                                 Failure = ex
                                 Steps.Clear()
                             End Try
-                            acting -= 1
+                            actingOn.Remove(f)
                         End Sub))
-                ElseIf acting > 0 Then
+                ElseIf actingOn.Contains(f) Then
                     Exit Sub
                 ElseIf TypeOf f Is START Then
-                    Pending = False
+                    If actingOn.Count = 0 Then Pending = False
                 ElseIf f.Modal Then
                     Parm.PressedKey = -10
                     f.Close()

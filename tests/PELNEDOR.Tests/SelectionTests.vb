@@ -18,8 +18,12 @@ Public Class SelectionTests
                     f.t1.Text = "2,5"
                     f.Cmd11.PerformClick()
                 End Sub),
-            Page(Of AskOperData2)(Sub(f) f.Cmd12.PerformClick()))
+            Page(Of AskOperData2)(
+                Sub(f)
+                    Assert.Equal(2.5F, inp(1).Raff.TE)
+                    f.t1.Text = "7"
+                    f.Cmd12.PerformClick()
+                End Sub))
         Assert.EndsWith("=2,5: MIN = 5°C" & vbCr, Assert.Single(ProgramRun.Messages.Distinct()))
-        Assert.Equal(2.5F, inp(1).Raff.TE)
     End Sub
 End Class

@@ -215,7 +215,11 @@ Friend Class AccGrid
             End If
         Next
         xlsx.SaveAs(ProjArchiv)
-        Process.Start(New ProcessStartInfo(ProjArchiv))
+        Try
+            Process.Start(New ProcessStartInfo(ProjArchiv))
+        Catch ex As System.ComponentModel.Win32Exception
+            ' No program is associated with the file: it stays where it was written.
+        End Try
     End Sub
 
     ' Recentres on every layout pass.

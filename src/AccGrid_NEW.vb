@@ -1067,7 +1067,11 @@ SKIP__SECTION_filling_accessory_list_1:
 
         ' Opens the saved file with the program associated with .XLSX.
         Dim xlfile1 As New Process() With {.StartInfo = New ProcessStartInfo(ProjArchiv)}
-        xlfile1.Start()
+        Try
+            xlfile1.Start()
+        Catch ex As System.ComponentModel.Win32Exception
+            ' No program is associated with the file: it stays where it was written.
+        End Try
 
     End Sub
 

@@ -179,7 +179,8 @@ Friend Class OfferShow
 		' The export buttons stay disabled while an export runs, so a second click cannot start
 		' another one.
 		DisableCmd()
-		XLSX_EXPORT_3()
+		' The user data's Excel export setting picks the export through Excel itself.
+		If TYPE2_EXCEL_EXPORT Then XLS_EXPORT() Else XLSX_EXPORT_3()
 		EnableCmd()
 	End Sub
 	
@@ -248,10 +249,10 @@ Friend Class OfferShow
 
         Dim LAST_INSTANCE As Short = 0
         Dim POSITION As Short = 0
-        ' Finds the last backslash. For "C:\p\a.vco" LAST_INSTANCE is 5, which splits the path
+        ' Finds the last path separator. For "C:\p\a.vco" LAST_INSTANCE is 5, which splits the path
         ' into "C:\p\" and "a.vco".
         Do
-            POSITION = InStr(POSITION + 1, ProjArchiv, "\")
+            POSITION = InStr(POSITION + 1, ProjArchiv, IO.Path.DirectorySeparatorChar)
             If POSITION < 1 Then Exit Do
             LAST_INSTANCE = POSITION
         Loop

@@ -110,11 +110,12 @@ Namespace Novacode
             End Set
         End Property
 
-        ' Appends the text as one run; a tab becomes a tab stop, a line end a line break.
+        ' Appends the text as one run; a tab becomes a tab stop, a line end a line break. NUL
+        ' characters, which the file format cannot hold, are dropped.
         Public Sub InsertText(text As String, Optional trackChanges As Boolean = False, Optional formatting As Formatting = Nothing)
             Dim r As New W.Run()
             If formatting IsNot Nothing Then r.Append(formatting.ToRunProperties())
-            Dim lines = text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(CChar(vbLf))
+            Dim lines = text.Replace(ChrW(0), "").Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(CChar(vbLf))
             For i = 0 To lines.Length - 1
                 If i > 0 Then r.Append(New W.Break())
                 Dim parts = lines(i).Split(CChar(vbTab))

@@ -151,9 +151,11 @@ Namespace SpreadsheetLight
             c.Kind = kind : c.Value = value
         End Sub
 
-        ' Text; a text starting with "=" is a formula.
+        ' Text; a text starting with "=" is a formula. NUL characters, which the file format cannot
+        ' hold, are dropped.
         Public Sub SetCellValue(row As Integer, col As Integer, value As String)
             If value Is Nothing Then value = ""
+            value = value.Replace(ChrW(0), "")
             If value.StartsWith("=") Then Put(row, col, "f"c, value.Substring(1)) Else Put(row, col, "s"c, value)
         End Sub
         Public Sub SetCellValue(row As Integer, col As Integer, value As Integer)

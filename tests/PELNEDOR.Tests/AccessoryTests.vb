@@ -101,12 +101,7 @@ Public Class AccessoryTests
     Public Sub The_AccGrid_NEW_export_writes_the_listed_accessories_to_an_xlsx()
         Dim before = DateTime.Now.AddSeconds(-2)
         ProgramRun.Run(ToAccessories(1, Page(Of AccGrid_NEW)(
-            Sub(f)
-                Try
-                    f.CmdExcel.PerformClick()
-                Catch ex As System.ComponentModel.Win32Exception ' no program to open the .xlsx with
-                End Try
-            End Sub)))
+            Sub(f) f.CmdExcel.PerformClick())))
         Assert.True(File.GetLastWriteTime(ProjArchiv) > before)
         Using x = SpreadsheetDocument.Open(ProjArchiv, False)
             Dim text = x.WorkbookPart.SharedStringTablePart?.SharedStringTable.InnerText & x.WorkbookPart.WorksheetParts.First().Worksheet.InnerText

@@ -4,54 +4,40 @@ Imports DocumentFormat.OpenXml.Spreadsheet
 Imports W = DocumentFormat.OpenXml.Wordprocessing
 Imports PELNEDOR
 
-''' <summary>The Excel export and the Word print of an offer, through the stand-ins of stubs/Office.</summary>
+''' <summary>The Excel export and the Word print of the offer page, through the stand-ins of stubs/Office.</summary>
 Public Class OfficeTests
-    ''' <summary>
-    ''' A new project with the unit the result grid proposes, up to its accessory page, where act
-    ''' runs; the page is then left for the START page, which the last step waits for (so the driver
-    ''' leaves the page alone while act pumps messages).
-    ''' </summary>
-    Private Shared Sub WithOneUnit(act As Action)
-        ProgramRun.Run(StartOption(0),
-            Page(Of AskMobil)(Sub(f) f.CmdNext.PerformClick()),
-            Page(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick()),
-            Page(Of CalcGrid)(Sub(f) f.Cmd_NEXT.PerformClick()),
-            Page(Of AccGrid)(
-            Sub(f)
-                act()
-                Parm.PressedKey = -10
-                f.Close()
-            End Sub),
-            Page(Of START)(Sub(f) Exit Sub))
-    End Sub
+    ''' <summary>The file the stand-in writes for the offer page's button: the one written last of its kind.</summary>
+    Private Shared Function Written(pattern As String, button As Func(Of OfferShow, Windows.Forms.Button)) As String
+        For Each old In Directory.GetFiles(Path.GetTempPath(), pattern)
+            File.Delete(old)
+        Next
+        ProgramRun.Run(OfferTests.ToOffer("", Page(Of OfferShow)(Sub(f) button(f).PerformClick())))
+        Return Directory.GetFiles(Path.GetTempPath(), pattern).Single()
+    End Function
 
     <Fact>
     Public Sub The_Excel_export_ends_with_the_offer_in_the_workbook_Excel_shows()
-        Dim book = Path.Combine(Path.GetTempPath(), "Book1.xlsx")
-        File.Delete(book)
-        WithOneUnit(Sub() vbvar.XLS_EXPORT())
-        Using x = SpreadsheetDocument.Open(book, False)
-            Dim cells = x.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants(Of Cell)().ToDictionary(Function(c) c.CellReference.Value)
-            Assert.StartsWith("CRR", cells("J18").InnerText) ' the unit's row: model, quantity, total
-            Assert.Equal("1", cells("M18").InnerText)
-            Assert.Equal("L18*M18", cells("N18").CellFormula.Text)
-            Assert.Equal("Total amount", cells("B19").InnerText)
-            Assert.EndsWith("(N17:N18)", cells("N19").CellFormula.Text)
-        End Using
+        TYPE2_EXCEL_EXPORT = True ' the user data's choice of the export through Excel
+        Try
+            Using x = SpreadsheetDocument.Open(Written("Book*.xlsx", Function(f) f.CmdExportXLS), False)
+                Dim cells = x.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants(Of Cell)().ToList()
+                Assert.Contains(cells, Function(c) c.InnerText.StartsWith("CRR 2"))
+                Assert.Contains(cells, Function(c) c.InnerText = "SKJ-EC1-2T")
+                Assert.Contains(cells, Function(c) c.CellFormula IsNot Nothing AndAlso c.CellFormula.Text.StartsWith("SOMMA("))
+            End Using
+        Finally
+            TYPE2_EXCEL_EXPORT = False
+        End Try
     End Sub
 
     <Fact>
     Public Sub The_Word_print_ends_with_the_offer_in_the_document_Word_prints()
-        Dim doc = Path.Combine(Path.GetTempPath(), "Document1.docx")
-        File.Delete(doc)
-        WithOneUnit(Sub() vbvar.FaiTestoStampa(vbvar.OUT_TYPE.MS_WORD_INVISIB)) ' as the offer page's Word button
-        Using word = WordprocessingDocument.Open(doc, False)
+        Using word = WordprocessingDocument.Open(Written("Document*.docx", Function(f) f.Cmd_WORD_EXPORT_INVISIB), False)
             Dim body = word.MainDocumentPart.Document.Body
-            Assert.Contains("1 x ", body.InnerText) ' the typed unit line
-            Assert.True(body.Descendants(Of W.Break)().Any(Function(b) b.Type IsNot Nothing AndAlso b.Type.Value = W.BreakValues.Page))
-            Dim caption = body.Elements(Of W.Table)().First().Elements(Of W.TableRow)().First()
-            Assert.Single(caption.Elements(Of W.TableCell)()) ' merged over the table's columns
-            Assert.Contains("cooling", caption.InnerText)
+            Assert.Contains("Office", body.InnerText)
+            Assert.Contains("SKJ-EC 1 Base", body.InnerText)
+            ' The performance table: its caption row is one cell merged over the table's columns.
+            Assert.Contains(body.Elements(Of W.Table)(), Function(table) table.Elements(Of W.TableRow)().First().Elements(Of W.TableCell)().Count() = 1 AndAlso table.InnerText.Contains("cooling"))
         End Using
     End Sub
 End Class

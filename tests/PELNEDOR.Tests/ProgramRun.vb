@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports System.Windows.Forms
 Imports PELNEDOR
@@ -34,6 +35,35 @@ Friend Module ProgramRun
                 CType(f.Controls.Find("Option0" & n, True)(0), RadioButton).Checked = True
                 f.CmdNEXT.PerformClick()
             End Sub)
+    End Function
+
+    ''' <summary>A step that answers the open or save file dialog d with the file name path.</summary>
+    Public Function FileDialogStep(d As Func(Of FileDialog), path As String) As RunStep
+        Return New RunStep With {
+            .WindowType = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic),
+            .Act = Sub(f)
+                       Dim field = Function(name As String) GetType(FileDialog).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(d())
+                       CType(field("fileNameComboBox"), ComboBox).Text = path
+                       CType(field("openSaveButton"), Button).PerformClick()
+                   End Sub}
+    End Function
+
+    ''' <summary>A user's click on a control.</summary>
+    Public Sub Click(c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>A user's click on a grid cell.</summary>
+    Public Sub ClickCell(g As DataGridView, row As Integer, col As Integer)
+        GetType(DataGridView).GetMethod("OnCellClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(col, row)})
+    End Sub
+
+    ''' <summary>The texts drawn in a PDF of the stand-in: each string's glyph codes mapped back to characters through the fonts' ToUnicode tables.</summary>
+    Public Function PdfText(file As String) As String
+        Dim streams = PdfSharpCore.Pdf.IO.PdfReader.Open(file, PdfSharpCore.Pdf.IO.PdfDocumentOpenMode.Import).Internals.GetAllObjects().OfType(Of PdfSharpCore.Pdf.PdfDictionary).Where(Function(d) d.Stream IsNot Nothing).Select(Function(d) Text.Encoding.GetEncoding(28591).GetString(d.Stream.UnfilteredValue)).ToList()
+        Dim map = streams.SelectMany(Function(s) Regex.Matches(s, "<(\w{4})><\w{4}><(\w{4})>").Cast(Of Match)).GroupBy(Function(m) m.Groups(1).Value).ToDictionary(Function(g) g.Key, Function(g) ChrW(Convert.ToInt32(g.First().Groups(2).Value, 16)))
+        Return String.Join(vbLf, streams.SelectMany(Function(s) Regex.Matches(s, "<([0-9A-F\s]+)> Tj").Cast(Of Match)).Select(
+            Function(m) String.Concat(Regex.Matches(Regex.Replace(m.Groups(1).Value, "\s", ""), "\w{4}").Cast(Of Match).Select(Function(g) map(g.Value)))))
     End Function
 
     Private UiThread As Thread
@@ -76,6 +106,8 @@ Friend Module ProgramRun
                     answered = f
                     Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                     CType(f.GetType().GetField("buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button())(0).PerformClick()
+                ElseIf Not CBool(GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)) Then
+                    Exit Sub ' still loading
                 ElseIf Steps.Count > 0 Then
                     If Not Steps.Peek().WindowType.IsInstanceOfType(f) Then Exit Sub
                     Dim s As RunStep = Steps.Dequeue()

@@ -812,7 +812,11 @@ Public Class CalcGrid_Chart
         PDF_Document.CreateFile()
         Dim AC As New ProcessStartInfo(PDF_FileName), PP2 As New Process
         PP2.StartInfo = AC
-        PP2.Start()
+        Try
+            PP2.Start()
+        Catch ex As System.ComponentModel.Win32Exception
+            ' No program is associated with the file: it stays where it was written.
+        End Try
 
     End Sub
     Private Sub PDF_DRAW_CHART(ByVal TabPage2 As TabPage)
@@ -867,8 +871,8 @@ Public Class CalcGrid_Chart
             Stream = New MemoryStream(saveStream.GetBuffer())
         End Using
 
-        ' Resize the chart image onto a Bitmap
-        Using metaFile As New Imaging.Metafile(Stream)
+        ' Resize the chart image (a metafile; the PNG of the stand-in chart under Mono) onto a Bitmap
+        Using metaFile As Image = Image.FromStream(Stream)
             Using image As Image = New Bitmap(CType((metaFile.Width * Resolution_Multiplier), Int32), CType((metaFile.Height * Resolution_Multiplier), Int32))
                 Using gr As Graphics = Graphics.FromImage(image)
                     gr.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports DocumentFormat.OpenXml.Packaging
 Imports PELNEDOR
@@ -14,7 +13,7 @@ Public Class AccessoryTests
         Return {Page(Of START)(Sub(f) Set_Default_Input()), StartOption(0),
             Page(Of AskMobil)(
             Sub(f)
-                FindSeries(f).SelectedIndex = series
+                ComboWith(f, "SKJ ECM").SelectedIndex = series
                 f.CmdNext.PerformClick()
             End Sub),
             Page(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick()),
@@ -29,23 +28,9 @@ Public Class AccessoryTests
             Page(Of CalcGrid)(Sub(f) f.Cmd_NEXT.PerformClick())}.Concat(steps).ToArray()
     End Function
 
-    Private Shared Function FindSeries(c As Control) As ComboBox
-        For Each k As Control In c.Controls
-            If TypeOf k Is ComboBox AndAlso CType(k, ComboBox).Items.Contains("SKJ ECM") Then Return k
-            Dim found = FindSeries(k)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
     Private Shared Function Column(g As DataGridView, c As Integer) As String()
         Return g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(c).Value)).ToArray()
     End Function
-
-    ''' <summary>A user's click on a grid cell.</summary>
-    Private Shared Sub ClickCell(g As DataGridView, row As Integer, col As Integer)
-        GetType(DataGridView).GetMethod("OnCellClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(col, row)})
-    End Sub
 
     <Fact>
     Public Sub Each_series_reaches_its_accessory_grid_with_the_workbook_accessories()

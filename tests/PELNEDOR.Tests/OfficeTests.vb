@@ -6,33 +6,40 @@ Imports PELNEDOR
 
 ''' <summary>The Excel export and the Word print of the offer page, through the stand-ins of stubs/Office.</summary>
 Public Class OfficeTests
-    ''' <summary>The file the stand-in writes for the offer page's button: the one written last of its kind.</summary>
-    Private Shared Function Written(pattern As String, button As Func(Of OfferShow, Windows.Forms.Button)) As String
+    ''' <summary>The file the stand-in writes for what the user does on the offer page: the one written last of its kind.</summary>
+    Private Shared Function Written(pattern As String, act As Action(Of OfferShow)) As String
         For Each old In Directory.GetFiles(Path.GetTempPath(), pattern)
             File.Delete(old)
         Next
-        ProgramRun.Run(OfferTests.ToOffer("", Page(Of OfferShow)(Sub(f) button(f).PerformClick())))
+        ProgramRun.Run(OfferTests.ToOffer("", Page(Of OfferShow)(act)))
         Return Directory.GetFiles(Path.GetTempPath(), pattern).Single()
     End Function
 
     <Fact>
-    Public Sub The_Excel_export_ends_with_the_offer_in_the_workbook_Excel_shows()
-        TYPE2_EXCEL_EXPORT = True ' the user data's choice of the export through Excel
+    Public Sub The_Excel_export_ends_with_the_offer_in_the_workbook_Excel_shows_with_the_chosen_decimal_separator()
         Try
-            Using x = SpreadsheetDocument.Open(Written("Book*.xlsx", Function(f) f.CmdExportXLS), False)
+            Using x = SpreadsheetDocument.Open(Written("Book*.xlsx",
+                Sub(f)
+                    TYPE2_EXCEL_EXPORT = True ' the user data's choice of the export through Excel
+                    f.ExcelDecimalSeparatorPoint.Checked = True
+                    f.CmdExportXLS.PerformClick()
+                End Sub), False)
                 Dim cells = x.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants(Of Cell)().ToList()
                 Assert.Contains(cells, Function(c) c.InnerText.StartsWith("CRR 2"))
                 Assert.Contains(cells, Function(c) c.InnerText = "SKJ-EC1-2T")
                 Assert.Contains(cells, Function(c) c.CellFormula IsNot Nothing AndAlso c.CellFormula.Text.StartsWith("SOMMA("))
+                Assert.Contains("0.00", x.WorkbookPart.WorkbookStylesPart.Stylesheet.NumberingFormats.Elements(Of NumberingFormat)().Select(Function(n) n.FormatCode.Value))
             End Using
         Finally
             TYPE2_EXCEL_EXPORT = False
+            My_Settings.ExcelDecimalSeparator = ","
+            My_Settings.Save()
         End Try
     End Sub
 
     <Fact>
     Public Sub The_Word_print_ends_with_the_offer_in_the_document_Word_prints()
-        Using word = WordprocessingDocument.Open(Written("Document*.docx", Function(f) f.Cmd_WORD_EXPORT_INVISIB), False)
+        Using word = WordprocessingDocument.Open(Written("Document*.docx", Sub(f) f.Cmd_WORD_EXPORT_INVISIB.PerformClick()), False)
             Dim body = word.MainDocumentPart.Document.Body
             Assert.Contains("Office", body.InnerText)
             Assert.Contains("SKJ-EC 1 Base", body.InnerText)

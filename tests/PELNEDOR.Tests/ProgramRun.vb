@@ -58,6 +58,15 @@ Friend Module ProgramRun
         GetType(DataGridView).GetMethod("OnCellClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(col, row)})
     End Sub
 
+    ''' <summary>The first combo box in c that lists item.</summary>
+    Public Function ComboWith(c As Control, item As String) As ComboBox
+        For Each k As Control In c.Controls
+            Dim found = If(TypeOf k Is ComboBox AndAlso CType(k, ComboBox).Items.Contains(item), k, ComboWith(k, item))
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
     ''' <summary>The texts drawn in a PDF of the stand-in: each string's glyph codes mapped back to characters through the fonts' ToUnicode tables.</summary>
     Public Function PdfText(file As String) As String
         Dim streams = PdfSharpCore.Pdf.IO.PdfReader.Open(file, PdfSharpCore.Pdf.IO.PdfDocumentOpenMode.Import).Internals.GetAllObjects().OfType(Of PdfSharpCore.Pdf.PdfDictionary).Where(Function(d) d.Stream IsNot Nothing).Select(Function(d) Text.Encoding.GetEncoding(28591).GetString(d.Stream.UnfilteredValue)).ToList()

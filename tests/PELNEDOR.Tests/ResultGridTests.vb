@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Reflection
-Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports DocumentFormat.OpenXml.Packaging
 Imports PELNEDOR
@@ -11,69 +10,35 @@ Imports PELNEDOR
 ''' heating), the calculation; then the grid's buttons and clicks as a user uses them.
 ''' </summary>
 Public Class ResultGridTests
+    Private Shared grid As CalcGrid
     Private Shared Function ToGrid(act As Action(Of CalcGrid), ParamArray more As RunStep()) As RunStep()
         Return ToGrid(0, act, more)
     End Function
     Private Shared Function ToGrid(series As Integer, act As Action(Of CalcGrid), ParamArray more As RunStep()) As RunStep()
         Return {StartOption(0), Page(Of AskMobil)(
             Sub(f)
-                SeriesList(f).SelectedIndex = series
+                ComboWith(f, "SKJ ECM").SelectedIndex = series
                 f.CmdNext.PerformClick()
             End Sub),
             Page(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick()),
-            Page(Of CalcGrid)(act)}.Concat(more).ToArray()
+            Page(Of CalcGrid)(Sub(f)
+                                  grid = f
+                                  act(f)
+                              End Sub)}.Concat(more).ToArray()
     End Function
 
     Private Shared Function Column(f As CalcGrid, c As Integer) As String()
         Return f.grd.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(c).Value)).ToArray()
     End Function
 
-    ''' <summary>A user's click on a column header or a cell of the grid.</summary>
+    ''' <summary>A user's click on a column header of the grid.</summary>
     Private Shared Sub ClickHeader(f As CalcGrid, col As Integer)
         GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.grd, {New DataGridViewCellMouseEventArgs(col, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
     End Sub
-    Private Shared Sub ClickCell(f As CalcGrid, row As Integer, col As Integer)
-        GetType(DataGridView).GetMethod("OnCellClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.grd, {New DataGridViewCellEventArgs(col, row)})
-    End Sub
-
-    ''' <summary>
-    ''' Presses the export button; the save-file dialog it opens gets the file name typed and Save
-    ''' pressed by a timer, as a user would.
-    ''' </summary>
-    Private Shared Sub ExportAs(f As CalcGrid, button As Button, name As String)
-        Dim field = Function(n As String) GetType(FileDialog).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f.SaveFileDialog1)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick,
-            Sub()
-                If Not Application.OpenForms.Cast(Of Form).Any(Function(w) w.Visible AndAlso w.GetType().Name = "DialogForm") Then Exit Sub
-                t.Stop()
-                CType(field("fileNameComboBox"), ComboBox).Text = name
-                CType(field("openSaveButton"), Button).PerformClick()
-            End Sub
-        File.Delete(name)
-        t.Start()
-        button.PerformClick()
-    End Sub
-
-    ''' <summary>The texts drawn in a PDF of the stand-in: each string's glyph codes mapped back to characters through the fonts' ToUnicode tables.</summary>
-    Private Shared Function PdfText(file As String) As String
-        Dim streams = PdfSharpCore.Pdf.IO.PdfReader.Open(file, PdfSharpCore.Pdf.IO.PdfDocumentOpenMode.Import).Internals.GetAllObjects().OfType(Of PdfSharpCore.Pdf.PdfDictionary).Where(Function(d) d.Stream IsNot Nothing).Select(Function(d) Text.Encoding.GetEncoding(28591).GetString(d.Stream.UnfilteredValue)).ToList()
-        Dim map = streams.SelectMany(Function(s) Regex.Matches(s, "<(\w{4})><\w{4}><(\w{4})>").Cast(Of Match)).GroupBy(Function(m) m.Groups(1).Value).ToDictionary(Function(g) g.Key, Function(g) ChrW(Convert.ToInt32(g.First().Groups(2).Value, 16)))
-        Return String.Join(vbLf, streams.SelectMany(Function(s) Regex.Matches(s, "<([0-9A-F\s]+)> Tj").Cast(Of Match)).Select(
-            Function(m) String.Concat(Regex.Matches(Regex.Replace(m.Groups(1).Value, "\s", ""), "\w{4}").Cast(Of Match).Select(Function(g) map(g.Value)))))
-    End Function
 
     ''' <summary>Model and total power of each calculated row, as each export must hold them.</summary>
     Private Shared Function RowTexts() As String()
         Return Enumerable.Range(1, NumOfRows).Where(Function(r) Txts(CCols.Modello, r) <> "").SelectMany(Function(r) {Txts(CCols.Modello, r), Txts(CCols.TotaleW, r)}).ToArray()
-    End Function
-
-    Private Shared Function SeriesList(c As Control) As ComboBox
-        For Each k As Control In c.Controls
-            Dim found = If(TypeOf k Is ComboBox AndAlso CType(k, ComboBox).Items.Contains("SKJ ECM"), k, SeriesList(k))
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
     End Function
 
     <Fact>
@@ -139,7 +104,7 @@ Public Class ResultGridTests
     Public Sub Next_saves_the_chosen_unit()
         ProgramRun.Run(ToGrid(
             Sub(f)
-                ClickCell(f, 0, CCols.Modello)
+                ClickCell(f.grd, 0, CCols.Modello)
                 f.Cmd_NEXT.PerformClick()
             End Sub))
         Assert.Equal(1, inp(1).SelectedUnit)
@@ -160,7 +125,8 @@ Public Class ResultGridTests
     <Fact>
     Public Sub The_text_export_holds_the_grid_rows()
         Dim name = Path.Combine(Path.GetTempPath(), "grid_rows.txt")
-        ProgramRun.Run(ToGrid(Sub(f) ExportAs(f, f.CmdExport, name)))
+        File.Delete(Path.ChangeExtension(name, ".TXT"))
+        ProgramRun.Run(ToGrid(Sub(f) f.CmdExport.PerformClick(), FileDialogStep(Function() grid.SaveFileDialog1, name)))
         Dim text = File.ReadAllText(Path.ChangeExtension(name, ".TXT"))
         Assert.All(RowTexts(), Sub(t) Assert.Contains(t, text))
     End Sub
@@ -168,11 +134,12 @@ Public Class ResultGridTests
     <Fact>
     Public Sub The_PDF_export_holds_the_grid_rows_in_the_chosen_orientation()
         Dim name = Path.Combine(Path.GetTempPath(), "grid_rows.pdf")
+        File.Delete(name)
         ProgramRun.Run(ToGrid(
             Sub(f)
                 f.ORIEN_LANDSCAPE.PerformClick()
-                ExportAs(f, f.Cmd_PDF, name)
-            End Sub))
+                f.Cmd_PDF.PerformClick()
+            End Sub, FileDialogStep(Function() grid.SaveFileDialog1, name)))
         Dim text = PdfText(name)
         Assert.All(RowTexts(), Sub(t) Assert.Contains(t, text))
         Dim page = PdfSharpCore.Pdf.IO.PdfReader.Open(name, PdfSharpCore.Pdf.IO.PdfDocumentOpenMode.Import).Pages(0)
@@ -182,12 +149,12 @@ Public Class ResultGridTests
     <Fact>
     Public Sub PDF_view_and_print_write_their_PDF_without_a_viewer_or_a_printer()
         Dim name = Path.Combine(Path.GetTempPath(), "grid_view.pdf"), printed = Path.Combine(CurDir(), "PROVA.PDF")
-        File.Delete(printed)
+        File.Delete(name) : File.Delete(printed)
         ProgramRun.Run(ToGrid(
             Sub(f)
-                ExportAs(f, f.CMD_PDF_VIEW, name)
+                f.CMD_PDF_VIEW.PerformClick()
                 f.CMD_print.PerformClick()
-            End Sub))
+            End Sub, FileDialogStep(Function() grid.SaveFileDialog1, name)))
         Assert.Contains(Txts(CCols.Modello, 1), PdfText(name))
         Assert.Contains(Txts(CCols.Modello, 1), PdfText(printed))
     End Sub
@@ -202,18 +169,30 @@ Public Class ResultGridTests
         End Using
     End Sub
 
-    <Fact(Skip:="Mono's System.Windows.Forms.DataVisualization leaves Chart.BeginInit and adding chart areas and series unimplemented, so CalcGrid_Chart cannot be built under Mono")>
+    <Fact>
     Public Sub The_fan_curve_chart_opens_with_the_operating_data_and_writes_its_PDF()
         Dim notes As String = ""
         Dim chartPdf = Path.Combine(CurDir(), "CHART.PDF")
         File.Delete(chartPdf)
-        ProgramRun.Run(ToGrid(Sub(f) f.Cmd_Diagram.PerformClick(), Page(Of CalcGrid_Chart)(
+        ' The curves of the ECM series: all its sizes verified at all its speeds.
+        Dim kept = inp(1) ' a new project starts from the last project's input
+        ProgramRun.Run(StartOption(0), Page(Of AskMobil)(
+            Sub(f)
+                ComboWith(f, "SKJ ECM").SelectedIndex = 1
+                ComboWith(f, "Verification of all sizes").SelectedItem = "Verification of all sizes"
+                ComboWith(f, Shown_Speeds(1)).SelectedIndex = InpPosSpeed_ALL - 1
+                f.CmdNext.PerformClick()
+            End Sub),
+            Page(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick()),
+            Page(Of CalcGrid)(Sub(f) f.Cmd_Diagram.PerformClick()), Page(Of CalcGrid_Chart)(
             Sub(c)
                 notes = c.lbl_NOTES.Text
                 c.Cmd_Screen_To_PDF.PerformClick()
                 c.CmdNext.PerformClick()
-            End Sub)))
+            End Sub))
+        inp(1) = kept
         Assert.Contains(RaffText, notes)
-        Assert.True(File.Exists(chartPdf))
+        Assert.Empty(ProgramRun.Messages)
+        Assert.Contains("Chart of Watt (total) vs motor control voltage", PdfText(chartPdf))
     End Sub
 End Class

@@ -215,11 +215,7 @@ Friend Class AccGrid
             End If
         Next
         xlsx.SaveAs(ProjArchiv)
-        Try
-            Process.Start(New ProcessStartInfo(ProjArchiv))
-        Catch ex As System.ComponentModel.Win32Exception
-            ' No program is associated with the file: it stays where it was written.
-        End Try
+        XLSX_SHOW_FILE()
     End Sub
 
     ' Recentres on every layout pass.

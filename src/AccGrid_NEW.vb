@@ -1066,12 +1066,7 @@ SKIP__SECTION_filling_accessory_list_1:
 
 
         ' Opens the saved file with the program associated with .XLSX.
-        Dim xlfile1 As New Process() With {.StartInfo = New ProcessStartInfo(ProjArchiv)}
-        Try
-            xlfile1.Start()
-        Catch ex As System.ComponentModel.Win32Exception
-            ' No program is associated with the file: it stays where it was written.
-        End Try
+        XLSX_SHOW_FILE()
 
     End Sub
 

@@ -272,13 +272,7 @@ Partial Class CalcGrid
         '=========================================
         Document.CreateFile()
         If PDFVIEW = PDF_VIEW.SAVE_AND_VIEW Then
-            Dim pr As New Process()
-            pr.StartInfo = New ProcessStartInfo(ProjArchiv)
-            ' Without a program to show or print the PDF, the file stays written and the job ends.
-            Try
-                pr.Start()
-            Catch ex As Exception
-            End Try
+            XLSX_SHOW_FILE()
         End If
         If PDFVIEW = PDF_VIEW.PRINT Then
 
@@ -292,9 +286,10 @@ Partial Class CalcGrid
             End With
             Dim pro As New System.Diagnostics.Process
             pro.StartInfo = psi
+            ' Without a program to print the PDF, the file stays written and the job ends.
             Try
                 pro.Start()
-            Catch ex As Exception
+            Catch ex As System.ComponentModel.Win32Exception
                 Exit Sub
             End Try
             ' Waits at most 20 seconds (20 × 1000 ms) for the hidden print process, then kills it

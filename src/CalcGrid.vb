@@ -486,7 +486,7 @@ Partial Friend Class CalcGrid
         If OutType = OUT_TYPE.DOCX And Not EXPORT_VISIB Then psi.Verb = "print"
         Try
             Process.Start(psi)
-        Catch ex As Exception
+        Catch ex As System.ComponentModel.Win32Exception
         End Try
     End Sub
 End Class

@@ -44,7 +44,7 @@ Partial Module vbvar
         wSheetPicture.SetPosition(1, 1)
         XLSX_Document.InsertPicture(wSheetPicture)
     End Sub
-    Private Sub XLSX_SHOW_FILE()
+    Friend Sub XLSX_SHOW_FILE()
         Dim MIO As String
         ' The workbook opens with the program associated to its extension. This relies on
         ' Process.Start using the shell, which is the default on .NET Framework.

@@ -189,7 +189,8 @@ Partial Friend Class CalcGrid
         If GRow < ymin Or GRow > ymax Then GRow = ymin
         pRow = GRow
         Cmd_Melremex_View_3Speeds.Visible = Not x_SHOW_DETAILS_3SPEEDS
-        Cmd_Diagram.Visible = Not DPW_CHART
+        ' The fan curves are drawn against the control voltage that the speed names give.
+        Cmd_Diagram.Visible = Not DPW_CHART AndAlso DecP(Values_From_Calc(ymin).SPEED_NAME) > 0
         CmdSelectAll.Visible = grd.Columns(CCols.Selection).Visible
         CmdClearAll.Visible = CmdSelectAll.Visible
         CLICKSTOP = False

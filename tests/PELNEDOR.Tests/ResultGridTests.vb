@@ -171,9 +171,12 @@ Public Class ResultGridTests
 
     <Fact>
     Public Sub The_fan_curve_chart_opens_with_the_operating_data_and_writes_its_PDF()
-        Dim notes As String = ""
+        Dim notes As String = "", crrOffered As Boolean = True
         Dim chartPdf = Path.Combine(CurDir(), "CHART.PDF")
         File.Delete(chartPdf)
+        ' CRR names its standard speeds (Max, Med, Min), with no voltage to draw them against.
+        ProgramRun.Run(ToGrid(Sub(f) crrOffered = f.Cmd_Diagram.Visible))
+        Assert.False(crrOffered)
         ' The curves of the ECM series: all its sizes verified at all its speeds.
         Dim kept = inp(1) ' a new project starts from the last project's input
         ProgramRun.Run(StartOption(0), Page(Of AskMobil)(

@@ -194,11 +194,11 @@ Partial Module vbvar
         objExcel.ScreenUpdating = False
 
         ' The index of 2 asks for the UI language. Each case below maps its language ID to an
-        ' XCEL_LANGS index (0 English, 1 Dutch, 2 German, 3 French, 4 Spanish, 5 Finnish, 6
+        ' XCEL_LANGS index less 1 (0 English, 1 Dutch, 2 German, 3 French, 4 Spanish, 5 Finnish, 6
         ' Italian, 7 Swedish, 8 Portuguese). That order must match XCEL_LANGS and XCEL_LocalSum.
         Dim AppLang As Integer = objExcel.LanguageSettings.LanguageID(2) 'MsoAppLanguageID.msoLanguageIDUI
 
-        Dim XLS_LANG_CURRENT_INDEX As Integer = XCEL_LANG_NUM
+        Dim XLS_LANG_CURRENT_INDEX As Integer = XCEL_LANG_NUM - 1
 
         ' 1 means the language matches, 0 means it differs from the configured one, and 2 means it
         ' is not supported.
@@ -370,8 +370,8 @@ Partial Module vbvar
 
         ' XLS_LANG_REQUIRED_INDEX stays 0 when no case sets it. The message built here is only
         ' shown when the result is 0.
-        Dim msg As String = vbCr + "Actual setting: " + XCEL_LANGS(XLS_LANG_CURRENT_INDEX)
-        msg = msg + vbCr + "Correct setting: " + XCEL_LANGS(XLS_LANG_REQUIRED_INDEX)
+        Dim msg As String = vbCr + "Actual setting: " + XCEL_LANGS(XLS_LANG_CURRENT_INDEX + 1)
+        msg = msg + vbCr + "Correct setting: " + XCEL_LANGS(XLS_LANG_REQUIRED_INDEX + 1)
 
         If IsUser("GARRINIX") Then
         ElseIf XLS_Lang_Result = 0 Then

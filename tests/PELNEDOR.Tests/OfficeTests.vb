@@ -15,23 +15,33 @@ Public Class OfficeTests
         Return Directory.GetFiles(Path.GetTempPath(), pattern).Single()
     End Function
 
-    <Fact>
-    Public Sub The_Excel_export_ends_with_the_offer_in_the_workbook_Excel_shows_with_the_chosen_decimal_separator()
+    ''' <summary>The stand-in reports English: the Excel language English matches it; Italian is named with the language to set.</summary>
+    <Theory>
+    <InlineData("English", "SUM(", Nothing)>
+    <InlineData("Italian", "SOMMA(", vbCr & "Actual setting: Italian" & vbCr & "Correct setting: English")>
+    Public Sub The_Excel_export_ends_with_the_offer_in_the_workbook_Excel_shows_with_the_chosen_decimal_separator_and_language(language As String, sum As String, warning As String)
+        Dim kept = My_Settings.ExcelLanguage
         Try
             Using x = SpreadsheetDocument.Open(Written("Book*.xlsx",
                 Sub(f)
                     TYPE2_EXCEL_EXPORT = True ' the user data's choice of the export through Excel
+                    My_Settings.ExcelLanguage = language
+                    ReadExcelLanguages()
                     f.ExcelDecimalSeparatorPoint.Checked = True
                     f.CmdExportXLS.PerformClick()
                 End Sub), False)
                 Dim cells = x.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants(Of Cell)().ToList()
                 Assert.Contains(cells, Function(c) c.InnerText.StartsWith("CRR 2"))
                 Assert.Contains(cells, Function(c) c.InnerText = "SKJ-EC1-2T")
-                Assert.Contains(cells, Function(c) c.CellFormula IsNot Nothing AndAlso c.CellFormula.Text.StartsWith("SOMMA("))
+                Assert.Contains(cells, Function(c) c.CellFormula IsNot Nothing AndAlso c.CellFormula.Text.StartsWith(sum))
                 Assert.Contains("0.00", x.WorkbookPart.WorkbookStylesPart.Stylesheet.NumberingFormats.Elements(Of NumberingFormat)().Select(Function(n) n.FormatCode.Value))
             End Using
+            Dim shown = ProgramRun.Messages.Where(Function(m) m.StartsWith("For a correct export to MS Excel")).Select(Function(m) m.Substring(m.IndexOf(vbCr)))
+            Assert.Equal(If(warning Is Nothing, New String() {}, {warning}), shown)
         Finally
             TYPE2_EXCEL_EXPORT = False
+            My_Settings.ExcelLanguage = kept
+            ReadExcelLanguages()
             My_Settings.ExcelDecimalSeparator = ","
             My_Settings.Save()
         End Try

@@ -46,23 +46,33 @@ Public Class StartTests
                 End Sub))
     End Sub
 
+    ''' <summary>Every text of a control and of the controls it holds.</summary>
+    Private Shared Function Texts(c As Control) As IEnumerable(Of String)
+        Return {c.Text}.Concat(c.Controls.Cast(Of Control).SelectMany(Function(k) Texts(k)))
+    End Function
+
+    Private Shared Function Language(name As String) As RunStep
+        Return Page(Of What_Lang)(
+            Sub(f)
+                f.LstLang.SelectedItem = name
+                f.CmdOK.PerformClick()
+            End Sub)
+    End Function
+
     <Fact>
     Public Sub A_language_chosen_in_What_Lang_changes_the_screen_texts()
-        Dim english As String = "", italian As String = ""
-        ProgramRun.Run(
-            Page(Of START)(Sub(f) english = f.Option00.Text), StartOption(4),
-            Page(Of What_Lang)(
-                Sub(f)
-                    f.LstLang.SelectedItem = "Italian"
-                    f.CmdOK.PerformClick()
-                End Sub),
-            Page(Of START)(Sub(f) italian = f.Option00.Text), StartOption(4),
-            Page(Of What_Lang)(
-                Sub(f)
-                    f.LstLang.SelectedItem = "English"
-                    f.CmdOK.PerformClick()
-                End Sub))
-        Assert.NotEqual(english, italian)
+        Dim english As New List(Of String), italian As String = "", german As New List(Of String)
+        ProgramRun.Run(Page(Of START)(Sub(f) english.AddRange(Texts(f))), StartOption(0), Page(Of AskMobil)(Sub(f) english.AddRange(Texts(f))))
+        Try
+            ProgramRun.Run(StartOption(4), Language("Italian"), Page(Of START)(Sub(f) italian = f.Option00.Text),
+                StartOption(4), Language("German"), Page(Of START)(Sub(f) german.AddRange(Texts(f))), StartOption(0), Page(Of AskMobil)(Sub(f) german.AddRange(Texts(f))))
+        Finally
+            ProgramRun.Run(StartOption(4), Language("English"))
+        End Try
+        Assert.DoesNotContain(italian, english)
+        ' No text of the START page and of the unit input is blank in German where English shows one.
+        Assert.Equal(english.Count, german.Count)
+        Assert.Empty(english.Zip(german, Function(e, g) If(g = "", e, "")).Where(Function(e) e <> ""))
         Assert.Equal(1, NotDLL.My_Settings.TextField)
     End Sub
 

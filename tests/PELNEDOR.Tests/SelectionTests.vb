@@ -24,8 +24,8 @@ Public Class SelectionTests
     ''' <summary>Model, speed and cooling capacity of each cooling row that the grid gets for series, at entering water temperature te.</summary>
     Private Shared Function CoolingRows(series As Integer, te As String) As (Unit As String, Power As Single)()
         Dim rows As (Unit As String, Power As Single)() = Nothing
-        Dim kept = inp(1) ' a new project starts from the last project's input
-        ProgramRun.Run(StartOption(0),
+        Dim kept As InpDatEachUnit ' a new project starts from the last project's input, read once the program runs
+        ProgramRun.Run(Page(Of START)(Sub(f) kept = inp(1)), StartOption(0),
             Page(Of AskMobil)(
                 Sub(f)
                     ComboWith(f, "SKJ ECM").SelectedIndex = series

@@ -95,10 +95,11 @@ Public Class AskMoreGrid
         Next
 
         ' Splits the width 10:10:80 out of 105. For a client width of 840 the columns get 80, 80
-        ' and 640.
+        ' and 640, kept as the fill weights: the columns fill the whole width 10:10:80.
         lst.Columns(0).Width = CInt(10 * lst.ClientSize.Width / 105)
         lst.Columns(1).Width = CInt(10 * lst.ClientSize.Width / 105)
         lst.Columns(2).Width = CInt(80 * lst.ClientSize.Width / 105)
+        For i = 0 To lst.ColumnCount - 1 : lst.Columns(i).FillWeight = lst.Columns(i).Width : Next
 
         'Header
         FrameParm(3)
@@ -122,6 +123,7 @@ Public Class AskMoreGrid
         ' The SelectionChanged this raises is ignored because CLICKSTOP is set, so GRow and
         ' ActualPos are set directly above.
         lst.Rows(GRow).Selected = True
+        lst.CurrentCell = lst.Rows(GRow).Cells(0)
         '
         CLICKSTOP = 0
     End Sub

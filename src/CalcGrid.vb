@@ -312,6 +312,7 @@ Partial Friend Class CalcGrid
         For r = 1 To UBound(Pos1)
             For i = 1 To LastTxts
                 grd.Rows(r - 1).Cells(i).Value = Txts(i, Pos1(r))
+                grd.Rows(r - 1).Cells(i).Style = grd.Rows(r - 1).Cells(i).Style.Clone() ' Mono's new rows share their column's style
             Next i
             grd.Rows(r - 1).Cells(CCols.Selection).Value = If(selecteds(r - 1), LblChecked.Image, LblUnchecked.Image)
         Next r

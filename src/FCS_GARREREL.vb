@@ -23,7 +23,7 @@ Public Class FCS_GARREREL
 
     ''' <summary>Closes the splash; the START page calls it when it opens.</summary>
     Public Shared Sub CloseSplash()
-        If Splash IsNot Nothing Then Splash.Close()
+        If Splash IsNot Nothing Then Splash.Dispose() ' Mono ignores Close on a form that START's dialog has disabled
         Splash = Nothing
     End Sub
 End Class

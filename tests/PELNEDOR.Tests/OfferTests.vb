@@ -151,6 +151,7 @@ Public Class OfferTests
         ProgramRun.Run(TwoPositions(
             Page(Of AskMoreGrid)(
                 Sub(f)
+                    Assert.All(f.lst.Columns.Cast(Of DataGridViewColumn), Sub(c) Assert.InRange(c.Width, 50, f.lst.Width)) ' No., Units and Reference readable
                     officeRow = Values_For_Proj_Saving(2, 1)
                     f.lst.Rows(1).Selected = True
                     f.CmdPosUp.PerformClick()
@@ -161,5 +162,38 @@ Public Class OfferTests
                 End Sub)))
         Assert.Equal(1, InOff.NumOfPositions)
         Assert.Equal(22, inp(1).FanType)
+    End Sub
+
+    <Fact>
+    Public Sub A_third_position_leaves_the_others_whole_and_revise_opens_the_chosen_one()
+        Dim units = Function() Enumerable.Range(1, InOff.NumOfPositions).Select(Function(p) Trim(inp(p).Posiz) & "|" & inp(p).NumUnit & "|" & Trim(Values_For_Proj_Saving(p, inp(p).SelectSpeedValue).ActualModelName)).ToArray()
+        Dim before(), after() As String, shown As String = "", revised As String = ""
+        ProgramRun.Run(TwoPositions(
+            Page(Of AskMoreGrid)(
+                Sub(f)
+                    before = units()
+                    f.CmdNewPos.PerformClick()
+                End Sub),
+            Page(Of AskMobil)(
+                Sub(f)
+                    f.Text1.Text = "Hall"
+                    f.Text2.Text = "3"
+                    CType(f.Controls.Find("lst3", True)(0), ComboBox).SelectedIndex = 1
+                    f.CmdNext.PerformClick()
+                End Sub),
+            Page(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick()),
+            Page(Of CalcGrid)(Sub(f) f.Cmd_NEXT.PerformClick()),
+            Page(Of AccGrid_NEW)(Sub(f) f.Cmd_NEXT.PerformClick()),
+            Page(Of AskMoreGrid)(
+                Sub(f)
+                    after = units()
+                    shown = f.Frame1.Text
+                    f.CmdPosRevision.PerformClick()
+                End Sub),
+            Page(Of AskMobil)(Sub(f) revised = f.Text1.Text)))
+        Assert.Equal(before, after.Take(2))
+        Assert.StartsWith("Hall|3|SKJ-EC", after(2))
+        Assert.Equal("Hall", revised)
+        Assert.EndsWith("(Rif= Hall)", shown)
     End Sub
 End Class

@@ -7,7 +7,7 @@ Imports PELNEDOR
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Runs the program once from its start (MainProg.Main, as the main form FCS_GARREREL runs it)
+''' Runs the program once from its start (its main form FCS_GARREREL: splash, then MainProg.Main)
 ''' on a UI thread of its own, and lets each test use it as a user would, starting at the START
 ''' page: each step waits for a window of its type and acts on it. Message boxes are answered with
 ''' their first button and their texts kept in Messages. When a test's steps are done, the window
@@ -144,7 +144,7 @@ Friend Module ProgramRun
             End Sub
         timer.Start()
         Try
-            MainProg.Main()
+            Application.Run(New FCS_GARREREL())
         Catch ex As Exception
             Failure = ex
         End Try

@@ -101,6 +101,21 @@ Public Class ResultGridTests
     End Sub
 
     <Fact>
+    Public Sub Only_the_chosen_unit_is_highlighted_and_a_click_moves_the_highlight()
+        Dim highlighted = Function(f As CalcGrid) f.grd.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Cells(CCols.Modello).Style.BackColor = Drawing.Color.Yellow).Select(Function(r) CStr(r.Cells(CCols.Modello).Value)).ToArray()
+        Dim first(), second() As String
+        ProgramRun.Run(ToGrid(
+            Sub(f)
+                ClickCell(f.grd, 0, CCols.Modello)
+                first = highlighted(f)
+                ClickCell(f.grd, 1, CCols.Modello)
+                second = highlighted(f)
+            End Sub))
+        Assert.Equal({"CRR 1", "CRR 1"}, first) ' its cooling and its heating line
+        Assert.Equal({"CRR 2", "CRR 2"}, second)
+    End Sub
+
+    <Fact>
     Public Sub Next_saves_the_chosen_unit()
         ProgramRun.Run(ToGrid(
             Sub(f)

@@ -10,6 +10,7 @@ Public Class StartTests
                 Assert.All({f.Option00, f.Option01, f.Option02, f.Option03}, Sub(o) Assert.NotEqual("", o.Text))
                 Assert.True(f.Option04.Visible)
                 Assert.Equal("CRR", FC(3).Model)
+                Assert.Empty(Application.OpenForms.OfType(Of SPLASH2))
             End Sub))
     End Sub
 

@@ -144,7 +144,7 @@ Friend Module ProgramRun
             End Sub
         timer.Start()
         Try
-            Application.Run(New FCS_GARREREL())
+            Application.Run(PELNEDOR.My.MyProject.Forms.FCS_GARREREL)
         Catch ex As Exception
             Failure = ex
         End Try

@@ -98,6 +98,7 @@ Public Class AccessoryTests
     <Fact>
     Public Sub An_internal_user_opens_the_full_accessory_list()
         Dim types(), listed() As String
+        Dim kept As New KeptSettings
         Pass_Word = NotDLL.My_Settings.CodiceUtente ' the user's code becomes the internal one
         Try
             ProgramRun.Run(StartOption(3), Page(Of UserData)(
@@ -116,6 +117,7 @@ Public Class AccessoryTests
         Finally
             Pass_Word = Guid.NewGuid().ToString("N")
             User_Internal = False
+            kept.PutBack()
         End Try
         Assert.Equal({"GRL", "VK2", "TEC", "FAK1", "FAK2"}, types)
         Assert.Equal({"OK", "OK", "OK", "OK", ""}, listed)

@@ -8,11 +8,23 @@ Imports PELNEDOR
 ''' P and PSE are kcal/h, QW l/h, dpw m H2O.
 ''' </summary>
 Public Class CoilModelTests
+    Implements IDisposable
+
+    ' A new project starts from the last project's input: the input the program had is put back after each test.
+    Private ReadOnly Kept As PUBLIC_DEFS.InpDatEachUnit
+
+    Public Sub New()
+        If PUBLIC_DEFS.batter(3, 1, 1).Rows = 0 Then ProgramRun.Run()   ' start the program once
+        Kept = PUBLIC_DEFS.inp(1)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        PUBLIC_DEFS.inp(1) = Kept
+    End Sub
 
     ' Rates speed 1 (420 m3/h) or another; flow > 0 fixes the water flow (l/h), else the leaving
     ' water temperature.
     Private Shared Sub Rate(fun As Short, glycolIdx As Short, Optional speed As Short = 1, Optional flow As Single = 0)
-        If PUBLIC_DEFS.batter(3, 1, 1).Rows = 0 Then ProgramRun.Run()   ' start the program once
         PUBLIC_DEFS.ActualPos = 1
         Utils.Set_Default_Input()
         PUBLIC_DEFS.inp(1).FanType = 3

@@ -20,7 +20,7 @@ Public Class OfficeTests
     <InlineData("English", "SUM(", Nothing)>
     <InlineData("Italian", "SOMMA(", vbCr & "Actual setting: Italian" & vbCr & "Correct setting: English")>
     Public Sub The_Excel_export_ends_with_the_offer_in_the_workbook_Excel_shows_with_the_chosen_decimal_separator_and_language(language As String, sum As String, warning As String)
-        Dim kept = My_Settings.ExcelLanguage
+        Dim kept As New KeptSettings
         Try
             Using x = SpreadsheetDocument.Open(Written("Book*.xlsx",
                 Sub(f)
@@ -40,10 +40,8 @@ Public Class OfficeTests
             Assert.Equal(If(warning Is Nothing, New String() {}, {warning}), shown)
         Finally
             TYPE2_EXCEL_EXPORT = False
-            My_Settings.ExcelLanguage = kept
+            kept.PutBack()
             ReadExcelLanguages()
-            My_Settings.ExcelDecimalSeparator = ","
-            My_Settings.Save()
         End Try
     End Sub
 

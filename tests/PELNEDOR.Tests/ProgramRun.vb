@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports System.Threading
@@ -150,3 +151,18 @@ Friend Module ProgramRun
         End Try
     End Sub
 End Module
+
+''' <summary>The settings in use and their CONFIG.XML, kept when made and put back by PutBack.</summary>
+Public Class KeptSettings
+    Private Shared ReadOnly Properties As PropertyInfo() = GetType(My_Settings_BASE).GetProperties()
+    Public Shared ReadOnly Config As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\PELNEDOR_OEM4.exe\CONFIG.XML"
+    Private ReadOnly Saved As Byte() = If(File.Exists(Config), File.ReadAllBytes(Config), Nothing)
+    Private ReadOnly Values As Object() = Properties.Select(Function(p) p.GetValue(NotDLL.My_Settings)).ToArray()
+
+    Public Sub PutBack()
+        For i = 0 To Properties.Length - 1
+            Properties(i).SetValue(NotDLL.My_Settings, Values(i))
+        Next
+        If Saved Is Nothing Then File.Delete(Config) Else File.WriteAllBytes(Config, Saved)
+    End Sub
+End Class

@@ -17,34 +17,39 @@ Public Class StartTests
     <Fact>
     Public Sub User_data_refuses_a_missing_required_field_then_is_saved_and_shown_again()
         Dim phoneLabel As String = ""
-        ProgramRun.Run(StartOption(3),
-            Page(Of UserData)(
-                Sub(f)
-                    f.TextNome.Text = "Anna"
-                    f.TextCognome.Text = "Rossi"
-                    f.TextSocieta.Text = "Studio Rossi"
-                    f.TextEmail.Text = "anna@example.org"
-                    f.TextTelefono.Text = ""
-                    phoneLabel = f.LabelTelefono.Text
-                    f.Cmd11.PerformClick()
-                End Sub),
-            Page(Of UserData)(
-                Sub(f)
-                    f.TextTelefono.Text = "0123 456"
-                    f.Cmd11.PerformClick()
-                End Sub))
-        Assert.Equal({"Dare un valore per: " & phoneLabel}, ProgramRun.Messages.Distinct())
-        Dim config = File.ReadAllText(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\PELNEDOR_OEM4.exe\CONFIG.XML")
-        Assert.Contains("<value>0123 456</value>", config)
+        Dim kept As New KeptSettings
+        Try
+            ProgramRun.Run(StartOption(3),
+                Page(Of UserData)(
+                    Sub(f)
+                        f.TextNome.Text = "Anna"
+                        f.TextCognome.Text = "Rossi"
+                        f.TextSocieta.Text = "Studio Rossi"
+                        f.TextEmail.Text = "anna@example.org"
+                        f.TextTelefono.Text = ""
+                        phoneLabel = f.LabelTelefono.Text
+                        f.Cmd11.PerformClick()
+                    End Sub),
+                Page(Of UserData)(
+                    Sub(f)
+                        f.TextTelefono.Text = "0123 456"
+                        f.Cmd11.PerformClick()
+                    End Sub))
+            Assert.Equal({"Dare un valore per: " & phoneLabel}, ProgramRun.Messages.Distinct())
+            Dim config = File.ReadAllText(KeptSettings.Config)
+            Assert.Contains("<value>0123 456</value>", config)
 
-        NotDLL.My_Settings.Load_Defaults()
-        NotDLL.My_Settings.Load()
-        ProgramRun.Run(StartOption(3),
-            Page(Of UserData)(
-                Sub(f)
-                    Assert.Equal("Anna", f.TextNome.Text)
-                    f.Cmd11.PerformClick()
-                End Sub))
+            NotDLL.My_Settings.Load_Defaults()
+            NotDLL.My_Settings.Load()
+            ProgramRun.Run(StartOption(3),
+                Page(Of UserData)(
+                    Sub(f)
+                        Assert.Equal("Anna", f.TextNome.Text)
+                        f.Cmd11.PerformClick()
+                    End Sub))
+        Finally
+            kept.PutBack()
+        End Try
     End Sub
 
     ''' <summary>Every text of a control and of the controls it holds.</summary>

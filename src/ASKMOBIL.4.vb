@@ -497,28 +497,34 @@ Partial Class AskMobil
         ' These series are fixed to one coil. The list is enabled only long enough to set that
         ' selection.
         If (IS_CVP() Or IS_CVP_ECM() Or IS_CFF_ECM()) Then
-            lst(idxNumOfCoils).Enabled = True
-            lst(idxNumOfCoils).SelectedIndex = 0
+            If (idxNumOfCoils >= 0) Then
+                lst(idxNumOfCoils).Enabled = True
+                lst(idxNumOfCoils).SelectedIndex = 0
+            End If
             inp(ActualPos).NumOfCoils = 1
-            lst(idxNumOfCoils).Enabled = False
+            If (idxNumOfCoils >= 0) Then lst(idxNumOfCoils).Enabled = False
             ChkQualiFun()
             If (idxEsecuz >= 0) Then lst(idxEsecuz).Enabled = False
 
             lst(idxGlycolDat).Enabled = True
         ElseIf (IS_CRR_ECM()) Then
-            lst(idxNumOfCoils).Enabled = True
-            lst(idxNumOfCoils).SelectedIndex = 0
+            If (idxNumOfCoils >= 0) Then
+                lst(idxNumOfCoils).Enabled = True
+                lst(idxNumOfCoils).SelectedIndex = 0
+            End If
             inp(ActualPos).NumOfCoils = 1
-            lst(idxNumOfCoils).Enabled = False
+            If (idxNumOfCoils >= 0) Then lst(idxNumOfCoils).Enabled = False
             ChkQualiFun()
-            lst(idxEsecuz).Enabled = True
+            If (idxEsecuz >= 0) Then lst(idxEsecuz).Enabled = True
 
             lst(idxGlycolDat).Enabled = True
         ElseIf (IS_CRR()) Then
-            lst(idxNumOfCoils).Enabled = True
-            lst(idxNumOfCoils).SelectedIndex = 0
+            If (idxNumOfCoils >= 0) Then
+                lst(idxNumOfCoils).Enabled = True
+                lst(idxNumOfCoils).SelectedIndex = 0
+            End If
             inp(ActualPos).NumOfCoils = 1
-            lst(idxNumOfCoils).Enabled = False
+            If (idxNumOfCoils >= 0) Then lst(idxNumOfCoils).Enabled = False
             ChkQualiFun()
 
             If (idxEsecuz >= 0) Then

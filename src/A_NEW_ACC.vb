@@ -134,7 +134,7 @@ Module A_NEW_ACC
             _Col_DESCR = Col_Idx_Base1(NEW_ACC_Col_FIRST_LANG) - Start_Col_Idx + _Col_DESCR
             ' For CRSL with SYROTOR this replaces the language offset: the description becomes
             ' column C itself, C minus A = 2, whatever the language.
-            If IS_CRSL() Or IS_CRSL_ECM() AndAlso IsUser("SYROTOR") Then _Col_DESCR = CrslAccFirstDesriptionColumn_0 - Start_Col_Idx
+            If (IS_CRSL() Or IS_CRSL_ECM()) AndAlso IsUser("SYROTOR") Then _Col_DESCR = CrslAccFirstDesriptionColumn_0 - Start_Col_Idx
             _Col_Price = Col_Idx_Base1(NEW_ACC_Col_Price) - Start_Col_Idx
             _Col_VERSION = Col_Idx_Base1(NEW_ACC_Col_VERSION) - Start_Col_Idx
             _Col_MOTOR = Col_Idx_Base1(NEW_ACC_Col_MOTOR) - Start_Col_Idx

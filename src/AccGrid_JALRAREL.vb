@@ -353,8 +353,6 @@ Friend Class AccGrid_JALRAREL
             ' Stops the per-row CellValueChanged work while every quantity is set to 0.
             CLICKSTOP = -1
 
-            Call Initialize_AccSelected()
-
             For AccSelected = 1 To AccGridNumOfItems
                 AcsryRecNum = AcsoryRecno(AccSelected)
                 GridRow = AccSelected - 1
@@ -367,6 +365,8 @@ Friend Class AccGrid_JALRAREL
                 End If
 
             Next AccSelected
+
+            Call Initialize_AccSelected()
 
             Call TellTotalItemsSelected()
             CLICKSTOP = 0
@@ -863,8 +863,9 @@ Friend Class AccGrid_JALRAREL
 ' block with LoadRec False.
 NextRec:
                 Catch ex As Exception
-                    ' Error code 53 is set and the message shown. The loop then goes on with the
-                    ' next block and the next row.
+                    ' Error code 53 is set and the message shown, and the row is not loaded. The
+                    ' loop then goes on with the next block and the next row.
+                    LoadRec = False
                     FANCOIL_SELECTION_ERROR_CODE = 53
                     DoMsgBox(ex.ToString, 30000)
                 End Try

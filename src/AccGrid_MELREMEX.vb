@@ -95,7 +95,7 @@ Friend Class AccGrid_MELREMEX
                     gridline = CType(i - 1, Short)
                     qty = CType(VB.Val(.g.Rows(gridline).Cells(colQ).Value), Short)
 
-                    num_accessories_selected = num_accessories_selected + 1
+                    If qty > 0 Then num_accessories_selected = num_accessories_selected + 1
                     Set_Accessory_Pieces(AcsryRecNum, qty)
                 Next i
 
@@ -633,6 +633,8 @@ Friend Class AccGrid_MELREMEX
                     End If
 
                     xlsDESCR = Trim(Accessory_Strings_From_Sheet(i)(Table_Col_DESCR))
+                    XLS_accessory_number = CType(Val(Accessory_Strings_From_Sheet(i)(Table_Col_ACC_NUM)), Integer)
+                    PUBLIC_DEFS.AcsryRecNum = CType(XLS_accessory_number, Short)
                     Select Case xlsACC_CODE
                         Case "", "-"
                             ROW_TO_RESOURCE = False

@@ -200,7 +200,7 @@ Partial Class AskMobil
 
                     If found AndAlso Not Is_Disable_Requested Then
                         .Item(i) = MyCheckedListBox.MyItemTypeEnum.Active
-                        .Items(i) = "RE-ENABLED"
+                        .Items(i) = VERSIONS(i)
                     End If
 
                 End If

@@ -251,7 +251,7 @@ Partial Friend Class AskMobil
                     lst(th).SelectedIndex = th1
                 Else
                     lst(th).Enabled = True
-                    lst(th).SelectedIndex = 1
+                    lst(th).SelectedIndex = th1
                     lst(th).Enabled = False
                 End If
             Else

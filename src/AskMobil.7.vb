@@ -137,7 +137,7 @@ Partial Friend Class AskMobil
             idxOfLastEnabled = lst(idxEsecuz).Items.Count - 1
             If idxOfFirstEnabled < 0 Or idxOfFirstEnabled > idxOfLastEnabled Then idxOfFirstEnabled = 0
             .Esecuz = idxOfFirstEnabled + 1
-            lst(idxEsecuz).SelectedIndex = .Esecuz - 1
+            If idxOfLastEnabled >= 0 Then lst(idxEsecuz).SelectedIndex = .Esecuz - 1
 
             ' For SK lines a remembered description overrides the numeric position, so the same
             ' version stays chosen when the item order differs. If the text occurs twice, the last

@@ -60,17 +60,22 @@ Partial Class AskMobil
             e.DrawBackground()
             ' The closed box and the edit area are drawn with an ellipsis. Open list items get a
             ' border and a 6-pixel horizontal inset.
-            If Not lst.DroppedDown Or e.State = DrawItemState.ComboBoxEdit Then
+            If Not lst.DroppedDown Or (e.State And DrawItemState.ComboBoxEdit) = DrawItemState.ComboBoxEdit Then
                 ' draw ComboBox control item
                 flags = TextFormatFlags.EndEllipsis
                 TextRenderer.DrawText(e.Graphics, text, e.Font, e.Bounds, e.ForeColor, flags)
             Else
                 ' draw ComboBox list item
-                e.Graphics.DrawRectangle(New Pen(System.Drawing.Color.Black, 1), e.Bounds)
-                Dim f As StringFormat = New StringFormat
-                f.LineAlignment = StringAlignment.Center
-                f.Alignment = StringAlignment.Near
-                e.Graphics.DrawString(text, e.Font, New SolidBrush(e.ForeColor), CType(Rectangle.Inflate(e.Bounds, -6, 0), RectangleF), f)
+                Using borderPen As New Pen(System.Drawing.Color.Black, 1)
+                    e.Graphics.DrawRectangle(borderPen, e.Bounds)
+                End Using
+                Using f As StringFormat = New StringFormat
+                    f.LineAlignment = StringAlignment.Center
+                    f.Alignment = StringAlignment.Near
+                    Using textBrush As New SolidBrush(e.ForeColor)
+                        e.Graphics.DrawString(text, e.Font, textBrush, CType(Rectangle.Inflate(e.Bounds, -6, 0), RectangleF), f)
+                    End Using
+                End Using
             End If
         End If
     End Sub

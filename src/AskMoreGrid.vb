@@ -14,10 +14,12 @@ Public Class AskMoreGrid
     Dim CmdPosDown_ToolTip As String
     Dim CmdPosUp_ToolTip As String
     Dim CmdPosRevision_ToolTip As String
+    Dim RowsFont As Font
 
 #Region " form evens"
     Private Sub AskMoreGrid_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Me.lst.Dispose()
+        If RowsFont IsNot Nothing Then RowsFont.Dispose()
         Me.Dispose()
     End Sub
 
@@ -59,7 +61,6 @@ Public Class AskMoreGrid
         lst.ColumnCount = 3
         lst.RowCount = 0
         lst.BackgroundColor = Color.White
-        lst.RowsDefaultCellStyle.Font = New Font(lst.RowsDefaultCellStyle.Font, FontStyle.Bold)
         lst.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
         With lst.ColumnHeadersDefaultCellStyle
@@ -81,8 +82,8 @@ Public Class AskMoreGrid
         With lst.RowsDefaultCellStyle
             .WrapMode = DataGridViewTriState.True
             .BackColor = Color.White
-            Dim font1 As FontFamily = New FontFamily("Arial")
-            .Font = New Font(font1, 9, FontStyle.Bold, GraphicsUnit.Point)
+            If RowsFont Is Nothing Then RowsFont = New Font("Arial", 9, FontStyle.Bold, GraphicsUnit.Point)
+            .Font = RowsFont
         End With
         Dim m As DataGridViewCell
 
@@ -262,6 +263,7 @@ Public Class AskMoreGrid
     End Sub
     Private Sub grd_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles lst.CellClick
         If CLICKSTOP Then Exit Sub
+        If e.RowIndex < 0 Then Exit Sub
         CLICKSTOP = -1 : GRow = e.RowIndex : ActualPos = GRow + 1
         Call ButtonText()
         CLICKSTOP = 0

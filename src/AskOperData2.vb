@@ -839,8 +839,8 @@ Public Class AskOperData2
 	Private Sub MyForm_Layout(ByVal sender As Object, ByVal e As System.Windows.Forms.LayoutEventArgs) Handles Me.Layout
 		Dim rec As System.Drawing.Rectangle = Screen.GetBounds(Me)
 
-		Dim x As Double = rec.Width / 2 - Me.Width / 2
-		Dim y As Double = rec.Height / 2 - Me.Height / 2
+		Dim x As Double = rec.X + rec.Width / 2 - Me.Width / 2
+		Dim y As Double = rec.Y + rec.Height / 2 - Me.Height / 2
 
 
 		Me.SetBounds(

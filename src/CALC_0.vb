@@ -174,6 +174,7 @@ Module CALC_0
             ' Water pressure drop is taken to grow with flow to the power 1.8, so flow is
             ' corrected by the drop ratio to the power 5/9 (1/1.8). For example, IDPW = 20 and dpw
             ' = 30 scale QW by about 0.80. The loop stops within 1% of IDPW or after five passes.
+            If Math.Abs(dpw - IDPW) / IDPW < 0.01 Or i > 4 Then Exit Do
             QW = QW * (IDPW / dpw) ^ (5 / 9)
         Loop Until Math.Abs(dpw - IDPW) / IDPW < 0.01 Or i > 4
     End Sub

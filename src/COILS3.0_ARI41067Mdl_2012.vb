@@ -415,7 +415,7 @@ SetThickness:
             Else
                 XS1 = ARI.AirEntalpy1 - (ARI.ReqPowerKcalh / (ARI.AirG * ARI.FrazTrattata))
                 TS = Get_Satur_Temp(XS1, ARI.PRESS_Ata)
-                If TS < ARI.TE Then RC0 = ARI.TE
+                If TS < ARI.TE Then TS = ARI.TE
                 If VapPress(TS) > ARI.PRESS_Ata Then
                     ARI.RC = 1
                 Else

@@ -307,9 +307,9 @@ L081:
         End If
 
         ARI.Dati.FC = Format(InData.FC, ".000")     '(meters of FRONT AIR COIL) '
-        ' The test reads the value CoeffPrezzo held before this line. Above 99, the new factor is
+        ' The test reads the new price factor. Above 99, the new factor is
         ' written with no decimals.
-        If Val(ARI.Dati.CoeffPrezzo) > 99 Then
+        If InData.PriceFactorP40 > 99 Then
             ARI.Dati.CoeffPrezzo = Format(InData.PriceFactorP40, "0")   'price factor for P-40
         Else
             ARI.Dati.CoeffPrezzo = Format(InData.PriceFactorP40, "0.000")   'price factor for P-40

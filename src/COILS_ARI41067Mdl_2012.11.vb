@@ -267,7 +267,7 @@ Start_IterativeFormule:
                 If (ARI.IsWithAirOffTemp = True AndAlso ARI.AriCycles <= 5 AndAlso Math.Abs(ARI.T2_Leaving_dry_bulb - ARI.AirT2) > 0.02) Then ARI.ReqPowerKcalh = ARI.ReqPowerKcalh * (ARI.T1_Entering_DryBulb - ARI.AirT2) / (ARI.T1_Entering_DryBulb - ARI.T2_Leaving_dry_bulb) : GoTo Start_IterativeFormule
 
 l_out:
-                If ARI.Overall Then
+                If ARI.Overall AndAlso Left(ARI.ErMesg, 1) = " " Then
                     CalcWithOverallDim()
                     ' The row is recalculated with the new length; the 20-pass limit stops an
                     ' endless loop.

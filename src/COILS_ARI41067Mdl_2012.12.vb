@@ -36,6 +36,8 @@ Partial Module COILS_ARI41067Mdl_2012
 
                 ChkMaxRows()
 
+                If Left(ARI.ErMesg, 1) <> " " Then Exit Sub
+
                 If ARI.IsSprayCoil Then
                     ARI.AirT2 = ARI.T2_Leaving_dry_bulb
                 End If

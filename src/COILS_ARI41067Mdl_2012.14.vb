@@ -117,9 +117,9 @@ Partial Module COILS_ARI41067Mdl_2012
             k = ARI.IA / 100
             ARI.IA = k * 100
         Else
-            ' Adding 25 before rounding to a Short lifts widths between 500 and 1000 to the next
+            ' Rounding the quotient up lifts widths between 500 and 1000 to the next
             ' multiple of 50: 620 and 601 both give 650, and 600 stays 600.
-            k = (ARI.IA + 25) / 50
+            k = -Int(-ARI.IA / 50)
             ARI.IA = k * 50
         End If
 FineDimens:

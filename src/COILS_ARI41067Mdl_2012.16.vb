@@ -183,7 +183,7 @@ Partial Module COILS_ARI41067Mdl_2012
             ARI.CoilFeedCode = ARI.FeedCod.ValvolaEspansione : Dim Ricirc As Single = DecP(ARI.Dati.Ricircolo)
             If (ARI.HeatOrCool = 1) Then
                 ARI.GasInFract = 1.0R : ARI.GasOutFract = 0
-            ElseIf (Ricirc <> 1) Then
+            ElseIf (Ricirc <> 1) AndAlso (Ricirc <> 0) Then
                 ARI.CoilFeedCode = ARI.FeedCod.Pompa
                 ' With pump feed the outlet temperature may not exceed the inlet.
                 If (ARI.TU > ARI.TE) Then ARI.TU = ARI.TE

@@ -149,9 +149,9 @@ Partial Module COILS_ARI41067Mdl_2012
         ARI.QS = ARI.CPG * ARI.QA * ARI.E * TS
 
         With ARI
-            ' Cross flow without a forced inside coefficient uses the water-based effectiveness
-            ' form and skips the LMTD path.
-            If (.HiInput <= 0.0 And .CROSS) Then
+            ' Cross flow on a non-steam coil without a forced inside coefficient uses the
+            ' water-based effectiveness form and skips the LMTD path.
+            If (.HiInput <= 0.0 And .CROSS And Not .IsSteamCoil) Then
                 Dim MM As Single
                 Dim BB As Single
                 Dim E2 As Single

@@ -226,7 +226,7 @@ labelSurfTempCalculationOutlet:
             ARI.AC = ARI.ACD + ARI.ACW  '      'NECESSARY CONDUCTANCE, DRY OR WET
             ' Rows required scale with the conductance ratio: NR 4, AC 150 and AO 120 give 5.
             ARI.NrReq = ARI.NR * ARI.AC / ARI.AO
-            ARI.CC = ARI.ACW / (ARI.CpARI * ARI.RaD * ARI.WA60)       'NUMBER OF CONDUCTANCE REQUIRED TO ABSORB H2-HB
+            ARI.CC = ARI.ACW / (ARI.CpARI * ARI.RaW * ARI.WA60)       'NUMBER OF CONDUCTANCE REQUIRED TO ABSORB H2-HB
             ARI.EC = System.Math.Exp(-ARI.CC)      'FRACTION OF AIR H2-HB REMOVED IN WET PORT
 
             ' EC equals 1 when CC is 0, for example when ACW is zero. That would divide by zero,

@@ -245,7 +245,7 @@ Partial Module COILS_ARI41067Mdl_2012
                 ' degrees and the search is repeated, for at most five passes.
                 If ARI.T2wb_Leaving_Air_Wet_Bulb > wbEnd Then Exit For
 
-                wbEnd = wbEnd - 10
+                If passIndex < 5 Then wbEnd = wbEnd - 10
             Next passIndex
 
             ' Still sitting on the lower bound means no wet bulb matched the leaving enthalpy.

@@ -333,7 +333,7 @@ Partial Module COILS_ARI41067Mdl_2012
 
                             ' devo cercare la temperatura Superf alette
                             ' superando il range di Tsmax e usarla come Tempsup in caso bagn totale
-                            If ARI.TWMforFW + ARI.C * (ARI.MeanAirEnth - ARI.AirEnthAtTgm) < ARI.SurfTempAtTgm Then
+                            If (ARI.TWMforFW + ARI.C * (ARI.MeanAirEnth - ARI.AirEnthAtTgm) - ARI.SurfTempAtTgm) * de < 0 Then
                                 Exit For
                             End If
                         Next

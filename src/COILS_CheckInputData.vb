@@ -259,7 +259,7 @@ Module COILS_CheckInputData
                     ARI.UmidRel2 = Rel_Umid(ARI.AirT2, ARI.X2gg, ARI.PRESS_Ata)
                     TS_aria = ARI.AirT2
                     XS = ARI.X2gg
-                    TBU = WetBulb(J, TS_aria, XS, ARI.PRESS_Ata)
+                    TBU = WetBulb(ARI.J2AirIn, TS_aria, XS, ARI.PRESS_Ata)
                     ARI.LeavingWB = TBU
                 End If
                 ' A leaving humidity given together with the power over-determines the layout.

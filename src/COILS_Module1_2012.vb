@@ -237,6 +237,7 @@ Module COILS_Module1_2012
             ' before FileGet.
             If Let1 < 1 Or Let1 >= NumCalcoli Then
                 ARI.ErMesg = "Wrong calculation number"
+                FileClose(4)
                 Return
             End If
 

@@ -499,6 +499,7 @@ Module Calc2
             End If
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
+            OneModelCalc = calc_exit.CoilCalc
             Dim errstr As String = ex.ToString()
             DoMsgBox(errstr, 30000)
         End Try
@@ -728,6 +729,7 @@ Module Calc2
             If ISDLL Then 'NOTA
                 a = "0.0"
                 Txts(CCols.Acquadm3s, NumOfRows) = Format(QW, a)
+                v = CSng(QW / F3600)
             Else
                 If Qw_lh Then
                     a = "0.0"

@@ -230,7 +230,7 @@ Partial Friend Class CalcGrid
                             Dim D01 As Integer = Math.Abs(GRow2Id - FirstRowID)
                             Dim D02 As Integer = Math.Abs(GRow2Id - LastRowID)
                             If D02 < D01 Then D01 = D02
-                            If D01 < D1 Then
+                            If GRow2Id >= 0 And D01 < D1 Then
                                 GRowId = GRow2Id
                                 D1 = D01
                                 D2 = D02
@@ -351,6 +351,7 @@ Partial Friend Class CalcGrid
         Catch ex As Exception
             ' EnableExports restores the export buttons when the print path throws.
             EnableExports()
+            DoMsgBox(ex.ToString, 30000)
         End Try
     End Sub
     Private Sub ReadDocument()

@@ -122,8 +122,11 @@ Partial Friend Class CalcGrid
         ' The embedded logo is written out as a file because AddPicture takes a path. It is saved
         ' under the resource name in the current directory, which is also the name checked with
         ' Dir below.
-        Dim oBmp As Bitmap = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(Wdimg))
-        oBmp.Save(Wdimg, System.Drawing.Imaging.ImageFormat.Jpeg)
+        Using oStrm As Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(Wdimg)
+            Using oBmp As Bitmap = Image.FromStream(oStrm)
+                oBmp.Save(Wdimg, System.Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
+        End Using
         left = 78
         top = 42.666668
 
@@ -233,8 +236,8 @@ Partial Friend Class CalcGrid
                             XLSX_Document.SetCellValueNumeric(XlsRow, LasCol, a)
                         Else
                             XLSX_Document.SetCellValue(XlsRow, LasCol, a)
-                            If LasCol > MaxColUsed Then MaxColUsed = LasCol
                         End If
+                        If LasCol > MaxColUsed Then MaxColUsed = LasCol
                     End If
                 End If
             Next

@@ -81,16 +81,22 @@ Friend Class MyCheckedListBox : Inherits CheckedListBox
 
         If x_Active Then
             RadioButtonRenderer.DrawRadioButton(e.Graphics, rBox.Location, rbState)
-            e.Graphics.DrawRectangle(New Pen(Color.Black, 1), rItem)
+            Using p As New Pen(Color.Black, 1)
+                e.Graphics.DrawRectangle(p, rItem)
+            End Using
         Else
             If x_Disabled Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.LightGray), rBoxBackColor)
-                e.Graphics.DrawRectangle(New Pen(Color.Black, 1), rItem)
-                e.Graphics.DrawString(Me.Items.Item(e.Index), e.Font, New SolidBrush(Color.DarkOliveGreen), rItem)
+                Using bBack As New SolidBrush(Color.LightGray), p As New Pen(Color.Black, 1), bText As New SolidBrush(Color.DarkOliveGreen)
+                    e.Graphics.FillRectangle(bBack, rBoxBackColor)
+                    e.Graphics.DrawRectangle(p, rItem)
+                    e.Graphics.DrawString(Me.Items.Item(e.Index), e.Font, bText, rItem)
+                End Using
             Else
-                e.Graphics.FillRectangle(New SolidBrush(Color.Snow), rBoxBackColor)
-                e.Graphics.DrawRectangle(New Pen(Color.DarkBlue, 1), rBoxFull)
-                e.Graphics.DrawString(Me.Items.Item(e.Index), e.Font, New SolidBrush(Color.DarkBlue), rBoxBackColor)
+                Using bBack As New SolidBrush(Color.Snow), p As New Pen(Color.DarkBlue, 1), bText As New SolidBrush(Color.DarkBlue)
+                    e.Graphics.FillRectangle(bBack, rBoxBackColor)
+                    e.Graphics.DrawRectangle(p, rBoxFull)
+                    e.Graphics.DrawString(Me.Items.Item(e.Index), e.Font, bText, rBoxBackColor)
+                End Using
             End If
         End If
     End Sub

@@ -781,9 +781,8 @@ Public Class My_Settings_BASE
         ' failure stay, and the rest keep their previous values.
         Try
             Dim Partial_FOLDER As String = System.IO.Path.GetFileNameWithoutExtension(Assembly.GetExecutingAssembly.Location)
-            ' The assembly name replaces the file name taken on the previous line. Save builds its
-            ' folder from the file name, so the two must be equal for CONFIG.XML to be found.
-            Partial_FOLDER = System.Reflection.Assembly.GetExecutingAssembly.GetName.Name
+            ' Save builds its folder from the file name too, so CONFIG.XML is found in the same
+            ' folder.
             Dim Full_FOLDER As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\" & Partial_FOLDER & ".exe\CONFIG.XML"
             ' CONFIG.XML takes priority. The older file is read only when CONFIG.XML is missing,
             ' never as a complement to it.
@@ -840,9 +839,11 @@ Public Class My_Settings_BASE
                 prop.SetValue(NotDLL.My_Settings, Setting_value, Nothing)
             End If
         Catch ex As Exception
-            ' The text "1" can be assigned only to a String property. For any other type this call
-            ' throws out of SetValue, and the caller's Catch ends the whole load.
-            prop.SetValue(NotDLL.My_Settings, "1", Nothing)
+            ' The text "1" can be assigned only to a String property. Any other type keeps its
+            ' current value.
+            If prop.PropertyType Is GetType(String) Then
+                prop.SetValue(NotDLL.My_Settings, "1", Nothing)
+            End If
         End Try
     End Sub
 
@@ -897,10 +898,16 @@ Public Class My_Settings_BASE
                     Dim node As XmlNode = SETTINGS.ChildNodes(i)
                     ' Settings in user.config carry their name as an attribute and the text in a
                     ' value child element, unlike the name, type and value elements of CONFIG.XML.
+                    ' Nodes without a name attribute, such as comments, are skipped.
+                    If node.Attributes Is Nothing OrElse node.Attributes("name") Is Nothing Then
+                        Continue For
+                    End If
                     Setting_name = node.Attributes("name").Value
-                    ' Every name in the file must match a property here. Otherwise prop is
-                    ' Nothing, the next line throws, and the remaining settings are not read.
+                    ' Names with no matching property here are skipped.
                     Dim prop As PropertyInfo = NotDLL.My_Settings.GetType().GetProperty(Setting_name)
+                    If prop Is Nothing Then
+                        Continue For
+                    End If
                     ' The type comes from the property, because user.config records none.
                     ' "System." is stripped so the name matches what SetValue tests, as in Save.
                     Setting_Type = prop.PropertyType.ToString()

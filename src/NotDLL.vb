@@ -54,14 +54,14 @@ Module NotDLL
         Dim ln As Short
 
         Str = ProjArchiv
-        ln = InStr(Str, ".")
+        ln = InStrRev(Str, ".")
 
         'Added 23-10-06
-        If ln > 1 Then
+        If ln > 1 AndAlso ln > InStrRev(Str, "\") Then
             Str = Left(Str, ln - 1)
         End If
 
-        ln = InStr(Str, ".")
+        ln = InStr(Left(Str, 1), ".")
 
         If File_Is_for_Save_PDF Then
             Str = Str & ".pdf"
@@ -77,8 +77,7 @@ Module NotDLL
         ' does.
         On Error GoTo errore
 
-        ' A dot is still present only when the name starts with one, since that case is not
-        ' trimmed above.
+        ' A name that starts with a dot is not trimmed above, so it is rejected here.
         If ln > 0 Then
             Err.Raise(222)
         End If
@@ -270,6 +269,8 @@ errore:
             FileOpen(1, ArchivFile, OpenMode.Random, OpenAccess.ReadWrite, , ArchivRecordLength)
         Else
             ArchivRecordLength = 8000
+            FileClose(1)
+            FileOpen(1, ArchivFile, OpenMode.Random, OpenAccess.ReadWrite, , ArchivRecordLength)
         End If
 
         Call SetProgVersion()
@@ -280,9 +281,9 @@ errore:
         'MAIN CICLE OF POSITIONS
         For act = 1 To InOff.NumOfPositions
 
-            ' Stops with the read error when the file is shorter than act records of the current
-            ' length, so a cut-off project is not loaded halfway.
-            If act * ArchivRecordLength > LOF(1) Then
+            ' Stops with the read error when the file ends before record 2*act+1 of the current
+            ' length starts, so a cut-off project is not loaded halfway.
+            If 2 * act * ArchivRecordLength >= LOF(1) Then
                 Call ErrMsg1()
                 FileClose(1)
                 Exit Sub
@@ -377,7 +378,7 @@ errore:
 
         FileClose(1)
 
-        If IsUser("MELREMEX") AndAlso VersIn < 11 Then
+        If IsUser("MELREMEX") AndAlso VersIn < 11 AndAlso act <= InOff.NumOfPositions Then
             Call Initialize_AccSelected3(inp(act))
             If act = 1 Then
                 MsgBox("CHECK ALL INPUT DATA:" & Chr(13) & _

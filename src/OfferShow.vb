@@ -19,8 +19,10 @@ Friend Class OfferShow
 	
 	Private Sub CmdSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdSave.Click
 		
+		Parm.PressedKey = 31111
 		WriteCalcData(SaveFileDialog1)
-		ProjSaved = True
+		If Parm.PressedKey <> 10 Then ProjSaved = True
+		Parm.PressedKey = 31111
 	End Sub
 	
 	Private Sub _FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed

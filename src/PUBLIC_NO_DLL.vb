@@ -25,6 +25,7 @@ Module PUBLIC_NO_DLL
                 objExcel.Visible = False
                 Dim EXCEL_VER As Integer
                 EXCEL_VER = Val(objExcel.Version) 'VER 14=OFFICE 2010, VER 12=OFFICE 2007,
+                If EXCEL_VER < 12 Then Throw New Exception("Excel version older than 12")
             Catch ex As Exception
                 ' Quit a partly started instance so no hidden Excel process keeps running.
                 If Not IsNothing(objExcel) Then

@@ -32,6 +32,7 @@ Class SPLASH2
         r.X = r.X + strokeWidth / 2
         r.Y = r.Y + strokeWidth / 2
         radius = radius - strokeWidth / 4
+        b.Dispose()
         b = New SolidBrush(Color.White)
         FillRoundedRectangle(g, r, radius, b)
         strokeWidth = 4
@@ -40,8 +41,10 @@ Class SPLASH2
         r.X = r.X + strokeWidth / 2
         r.Y = r.Y + strokeWidth / 2
         radius = radius - strokeWidth / 4
+        b.Dispose()
         b = New SolidBrush(System.Drawing.Color.Cyan)
         FillRoundedRectangle(g, r, radius, b)
+        b.Dispose()
     End Sub
     Private Sub SPLASH_FORM2_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
         'allow form to be moved anywhere on screen

@@ -445,7 +445,7 @@ Module Speed_Functions
                     ' Example: 9 - {8,6,4,3,1} gives steps 1, 3, 5, 6 and 8. These are 10, 7.5, 5,
                     ' 3 and 1 V, matching CRC_ECM_5SPEEDS_VOLTS.
                     ActualSpeed_From_ActualSpeedIdx = MaxIdx - CRC_ECM_standard_5_speed(ActualSpeedIdx)
-                ElseIf Selected_Speed_Range = InpPosSpeed_1_OF_10V And InpPosSpeed_1_OF_10V > 0 Then
+                ElseIf Selected_Speed_Range >= InpPosSpeed_1_OF_10V And InpPosSpeed_1_OF_10V > 0 Then
                     ActualSpeed_From_ActualSpeedIdx = ActualSpeedIdx
                 ElseIf Selected_Speed_Range = InpPosSpeed_1_TO_10V Then
                     ActualSpeed_From_ActualSpeedIdx = ActualSpeedIdx
@@ -1052,7 +1052,7 @@ Module Speed_Functions
             Exit Sub
         End If
 
-        For interspeed = 2 To NumOfSpeedsSTD
+        For interspeed = min_avail_speed + 1 To NumOfSpeedsSTD
             If ActualVoltage < Volt_STD(interspeed) Then
                 Exit For
             End If

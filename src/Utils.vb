@@ -420,6 +420,8 @@ Module Utils
                     isCDROM = 0
                     WORKINGDISK = ""
                     Err.Clear()
+                    FileClose(1)
+                    System.IO.File.Delete("aaa.bas")
                     Exit Sub
                 End If
             End If

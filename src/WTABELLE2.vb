@@ -443,7 +443,7 @@ Module WTAB_ACSRY2
       AccRecNum = PUBLIC_DEFS.AccLin.INTERNAL_CODE - 2
       ' Records land at slot INTERNAL_CODE - 2, whatever their sheet row. Code 50 goes to slot 48.
       ' A code beyond the current bound grows the array.
-      If AccRecNum > PUBLIC_DEFS.AcsryNumOfRec Then ' This record has a bigger code, need to increase the array
+      If AccRecNum > UBound(PUBLIC_DEFS.AccLins) Then ' This record has a bigger code, need to increase the array
         ReDim Preserve PUBLIC_DEFS.AccLins(AccRecNum)
         PUBLIC_DEFS.AccLins(AccRecNum) = PUBLIC_DEFS.AccLin
       Else ' New record has smaller code fit in the hole of an older record with no data

@@ -803,6 +803,10 @@ Skip:
                     Exec(ExecIdx).Price(Coil, modelIdx, SerIdx, UserIdx) = Exec(start).Price(Coil, modelIdx, SerIdx, UserIdx)
                     Exec(ExecIdx).CodiceMagaz(Coil, modelIdx, SerIdx) = Exec(start).CodiceMagaz(Coil, modelIdx, SerIdx)
                     If IsUser("ARBONIA HOVAL") Then Exec(ExecIdx).MODEL(Coil, modelIdx, SerIdx) = Exec(start).MODEL(Coil, modelIdx, SerIdx)
+                    If IsUser("VENTERRA") Then
+                        Exec(ExecIdx).MODEL_DESCR_BY_EXECUTION_ENGL(Coil, SerIdx) = Exec(start).MODEL_DESCR_BY_EXECUTION_ENGL(Coil, SerIdx)
+                        Exec(ExecIdx).MODEL_DESCR_BY_EXECUTION_RUSS(Coil, SerIdx) = Exec(start).MODEL_DESCR_BY_EXECUTION_RUSS(Coil, SerIdx)
+                    End If
                     Exec(ExecIdx).MODEL_GARREREL(Coil, modelIdx, SerIdx) = Exec(start).MODEL_GARREREL(Coil, modelIdx, SerIdx)
                     Exec(ExecIdx).DIMENSION_OEM(Coil, modelIdx, SerIdx) = Exec(start).DIMENSION_OEM(Coil, modelIdx, SerIdx)
                 Next UserIdx

@@ -148,7 +148,13 @@ Partial Module vbvar
         u = FramLin()
         WORD_WrtTextBlock()
 
-        If (Fun = 2) And (IsAirRh) Then ValToPrint = inp(ActualPos).UR1
+        If (Fun = 2) And (IsAirRh) Then
+            ValToPrint = inp(ActualPos).UR1
+            tbl.Rows.Add()
+            RowIdx = RowIdx + 1
+            tbl.Cell(RowIdx, 1).Range.Text = F
+            tbl.Cell(RowIdx, 2).Range.Text = Format(ValToPrint, u)
+        End If
 
         u = FramLin()
         WORD_WrtTextBlock()

@@ -128,11 +128,6 @@ Partial Module vbvar
             ' (Actually it's really an Offset of user-finger-chosen-speed in relation to FIRST_POS_OF_SPEEDS_SAVED)
             COLUMN_SELECTED = SELECTED_COLUMN
 
-            ' Column 1 holds labels, so the chosen speed offset is shifted by one.
-            If COLUMN_SELECTED > 0 And COLUMN_SELECTED <= LAST_POS_OF_SPEEDS_SAVED Then
-                tbl.Cell(1, COLUMN_SELECTED + 1).Range.Font.Bold = True
-            End If
-
             ' Every FramLin call below takes the next line, so the calls must stay in this
             ' order. Lines for skipped rows are still read so that later rows keep their
             ' labels.
@@ -155,6 +150,11 @@ Partial Module vbvar
                 ' example, with FIRST_POS 3, SpeedIdx 4 goes to column 3.
                 tbl.Cell(j1, (SpeedIdx - FIRST_POS_OF_SPEEDS_SAVED) + 2).Range.Text = H_SPEED_NAME(SpeedIdx)
             Next
+
+            ' Column 1 holds labels, so the chosen speed offset is shifted by one.
+            If COLUMN_SELECTED > 0 And COLUMN_SELECTED <= LAST_POS_OF_SPEEDS_SAVED Then
+                tbl.Cell(j1, COLUMN_SELECTED + 1).Range.Font.Bold = True
+            End If
 
             'write each input
             F = FramLin()

@@ -12,6 +12,7 @@ Partial Module vbvar
         'modello
         objSheet.Cells(XlsRow, XlsDescrCol).Font.Bold = True
         If AccesoriesSelection Then
+            If IsUser("MELREMEX") Then TIPOSTR = "2" Else TIPOSTR = "1"
         Else
             F = MODEL_NAME_TO_PREZ()
             Call XLS_PrintLine0(-1, 1, 1)

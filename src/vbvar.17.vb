@@ -8,6 +8,7 @@ Partial Module vbvar
         Dim img_ByteArray() As Byte
         Dim wSheetPicture As SpreadsheetLight.Drawing.SLPicture
         Dim graphic As System.Drawing.Graphics
+        Dim manifestResourceStream As System.IO.Stream = Nothing
 
         'controllo solo che ci sia il file
         If Not LOGO_FILE_PATH.Contains("PELNEDOR.") Then
@@ -22,7 +23,7 @@ Partial Module vbvar
         LOGO_SCALE_FACTOR /= 1.4
 
         If LOGO_FILE_PATH.Contains("PELNEDOR.") Then
-            Dim manifestResourceStream As System.IO.Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(LOGO_FILE_PATH)
+            manifestResourceStream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(LOGO_FILE_PATH)
             If manifestResourceStream Is Nothing Then
                 MsgBox("MISSING file for LOGO")
                 Exit Sub
@@ -34,12 +35,16 @@ Partial Module vbvar
         saida = New System.Drawing.Bitmap(CInt(img.Width / LOGO_SCALE_FACTOR), CInt(img.Height / LOGO_SCALE_FACTOR))
         graphic = System.Drawing.Graphics.FromImage(saida)
         graphic.DrawImage(img, 0, 0, saida.Width + 1, saida.Height + 1)
+        graphic.Dispose()
+        img.Dispose()
+        If manifestResourceStream IsNot Nothing Then manifestResourceStream.Dispose()
         Using PictureStream As New System.IO.MemoryStream()
-            saida.Save(PictureStream, System.Drawing.Imaging.ImageFormat.Bmp)
+            saida.Save(PictureStream, System.Drawing.Imaging.ImageFormat.Png)
             ' MemoryStream.ToArray still returns the bytes after the stream is closed.
             PictureStream.Close()
             img_ByteArray = PictureStream.ToArray
         End Using
+        saida.Dispose()
         wSheetPicture = New SpreadsheetLight.Drawing.SLPicture(img_ByteArray, DocumentFormat.OpenXml.Packaging.ImagePartType.Png)
         wSheetPicture.SetPosition(1, 1)
         XLSX_Document.InsertPicture(wSheetPicture)

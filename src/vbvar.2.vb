@@ -501,7 +501,7 @@ Partial Module vbvar
         ' first.
         a2 = FramLin()
 
-        If (IS_CRSO() Or IS_CRS_ECM() Or IS_CRSL() Or IS_CRSL_ECM() Or IS_MTL()) Then F = a2
+        If (IS_CRSO() Or IS_CRS_ECM() Or IS_CRSL() Or IS_CRSL_ECM() Or IS_MTL() Or IS_MTL_ECM()) Then F = a2
 
         SendPrn()
 

@@ -162,6 +162,8 @@ Partial Module vbvar
             ' AddPicture needs a file path, so embedded resources are first written out as a JPEG.
             PictureFile = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "DRAWING.jpg")
             bmp.Save(PictureFile, Imaging.ImageFormat.Jpeg)
+            bmp.Dispose()
+            s.Dispose()
         Else
             If System.IO.File.Exists(PictureFile) = False Then Exit Sub
         End If
@@ -300,7 +302,7 @@ Partial Module vbvar
         ' Only logos on disk are checked. Embedded resources are assumed to exist.
         If Not LOGO.Contains("PELNEDOR.") And LOGO <> "" And Dir$(LOGO) = "" Then
             MsgBox("image file missing")
-        Else
+        ElseIf LOGO <> "" Then
 
             If LOGO.Contains("PELNEDOR.") Then
                 Dim s As System.IO.Stream
@@ -310,6 +312,8 @@ Partial Module vbvar
                 ' WORD_END_DOC, so this overwrite happens after it.
                 LOGO = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "DRAWING.JPG")
                 bm.Save(LOGO, System.Drawing.Imaging.ImageFormat.Jpeg)
+                bm.Dispose()
+                s.Dispose()
             End If
 
             pageObj.Shapes.AddPicture(LOGO, False, True, 0, 0, w, h)

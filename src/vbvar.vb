@@ -254,11 +254,11 @@ Partial Module vbvar
     ''' </summary>
     Public Function accNam(ByVal CodeAlso As Short) As String
         If IsUser("MELREMEX") Then
-            accNam = accNam_MELREMEX(CodAcc)
+            accNam = accNam_MELREMEX(CodeAlso)
         ElseIf IsUser("JALRAREL") Then
-            accNam = accNam_JALRAREL(CodAcc)
+            accNam = accNam_JALRAREL(CodeAlso)
         ElseIf IS_NEW_ACC() Then
-            accNam = accNam_NEW(CodAcc)
+            accNam = accNam_NEW(CodeAlso)
         Else
             accNam = Trim(AccLin.DESCR)
             If IsUser("GARRINIX") Then

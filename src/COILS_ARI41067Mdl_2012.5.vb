@@ -452,7 +452,7 @@ NextIterat:
             ARI.NrReq = ARI.NR * ARI.AC / ARI.AO
 
             ' DETERMINO IL FATTORE DI BYPASS E LE CONDIZIONI DI USCITA DELL'ARIA
-            ARI.CC = ARI.ACW / (1.0182 * ARI.RaD * ARI.WA60)
+            ARI.CC = ARI.ACW / (1.0182 * ARI.RaW * ARI.WA60)
             ' EC = exp(-CC) is the bypass factor; for example, CC 2 gives EC ≈ 0.135.
             ARI.EC = Math.Exp(-ARI.CC)
 

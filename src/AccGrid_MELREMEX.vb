@@ -905,7 +905,9 @@ Friend Class AccGrid_MELREMEX
 ' ROW_TO_RESOURCE False.
 SKIP_ACC_LIST_COMPLETION:
                 Catch ex As Exception
-                    ' An error on one row is reported and the loop goes on with the next row.
+                    ' An error on one row is reported, the row is not loaded, and the loop goes on
+                    ' with the next row.
+                    ROW_TO_RESOURCE = False
                     FANCOIL_SELECTION_ERROR_CODE = 53
                     DoMsgBox(ex.ToString, 30000)
                 End Try

@@ -128,11 +128,6 @@ Partial Module vbvar
             tbl.PreferredWidth = larghezza_tabella
 
             COLUMN_SELECTED = SELECTED_COLUMN
-            ' Column 1 holds labels, hence the +1. A zero or out-of-range selection leaves the
-            ' header plain.
-            If COLUMN_SELECTED > 0 And COLUMN_SELECTED <= LAST_POS_OF_SPEEDS_SAVED Then
-                tbl.Cell(1, COLUMN_SELECTED + 1).Range.Font.Bold = True
-            End If
             tbl.Rows.Add()
             iRow = iRow + 1
             tbl.Cell(iRow, 1).Range.Text = Trim(appo_stringa)
@@ -142,6 +137,11 @@ Partial Module vbvar
                 ' 1, speed 1 goes to column 2.
                 tbl.Cell(iRow, SpeedIdx - FIRST_POS_OF_SPEEDS_SAVED + 2).Range.Text = H_SPEED_NAME(SpeedIdx)
             Next
+            ' Column 1 holds labels, hence the +1. A zero or out-of-range selection leaves the
+            ' speed names plain.
+            If COLUMN_SELECTED > 0 And COLUMN_SELECTED <= LAST_POS_OF_SPEEDS_SAVED Then
+                tbl.Cell(iRow, COLUMN_SELECTED + 1).Range.Font.Bold = True
+            End If
 
             If IS_CRS_ECM() Then
                 tbl.Rows.Add()

@@ -322,23 +322,29 @@ Partial Friend Class AskMobil
             'Se scelgo i ventilatori CVP e CFR rendo LIBERO
             'quindi non modificabile dall'operatore il numero delle batterie
             If IS_CVP() Or IS_CVP_ECM() Or IS_CRR_ECM() Or IS_CFR() Or IS_CFF_ECM() Then
-                lst(idxNumOfCoils).Enabled = True
-                lst(idxNumOfCoils).SelectedIndex = 0
+                If idxNumOfCoils >= 0 Then
+                    lst(idxNumOfCoils).Enabled = True
+                    lst(idxNumOfCoils).SelectedIndex = 0
+                End If
                 inp(ActualPos).NumOfCoils = 1
-                lst(idxNumOfCoils).Enabled = False
+                If idxNumOfCoils >= 0 Then lst(idxNumOfCoils).Enabled = False
                 ChkQualiFun()
 
             ElseIf IS_CRR() Then
-                lst(idxNumOfCoils).Enabled = True
-                lst(idxNumOfCoils).SelectedIndex = 0
+                If idxNumOfCoils >= 0 Then
+                    lst(idxNumOfCoils).Enabled = True
+                    lst(idxNumOfCoils).SelectedIndex = 0
+                End If
                 inp(ActualPos).NumOfCoils = 1
-                lst(idxNumOfCoils).Enabled = False
+                If idxNumOfCoils >= 0 Then lst(idxNumOfCoils).Enabled = False
                 ChkQualiFun()
 
                 inp(ActualPos).Esecuz = 1
-                lst(idxEsecuz).Enabled = True
-                lst(idxEsecuz).SelectedIndex = 0
-                lst(idxEsecuz).Enabled = False
+                If idxEsecuz >= 0 Then
+                    lst(idxEsecuz).Enabled = True
+                    lst(idxEsecuz).SelectedIndex = 0
+                    lst(idxEsecuz).Enabled = False
+                End If
                 'QualiFun può essere sia umida che secca
             Else
                 If idxNumOfCoils >= 0 Then

@@ -220,6 +220,6 @@ Friend Class AccGrid
 
     ' Recentres on every layout pass.
     Private Sub AccGrid_Layout(sender As Object, e As LayoutEventArgs) Handles Me.Layout
-        SetBounds((Screen.GetBounds(Me).Width - Width) / 2, (Screen.GetBounds(Me).Height - Height) / 2, Width, Height, BoundsSpecified.Location)
+        SetBounds(Screen.GetBounds(Me).X + (Screen.GetBounds(Me).Width - Width) / 2, Screen.GetBounds(Me).Y + (Screen.GetBounds(Me).Height - Height) / 2, Width, Height, BoundsSpecified.Location)
     End Sub
 End Class

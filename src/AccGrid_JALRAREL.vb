@@ -90,7 +90,7 @@ Friend Class AccGrid_JALRAREL
     ''' </summary>
     Private Sub MyForm_Layout(ByVal sender As Object, ByVal e As System.Windows.Forms.LayoutEventArgs) Handles Me.Layout
         ' ============================================================================
-        SetBounds((System.Windows.Forms.Screen.GetBounds(Me).Width / 2) - (Me.Width / 2), (System.Windows.Forms.Screen.GetBounds(Me).Height / 2) - (Me.Height / 2), Me.Width, Me.Height, System.Windows.Forms.BoundsSpecified.Location)
+        SetBounds(System.Windows.Forms.Screen.GetBounds(Me).X + (System.Windows.Forms.Screen.GetBounds(Me).Width / 2) - (Me.Width / 2), System.Windows.Forms.Screen.GetBounds(Me).Y + (System.Windows.Forms.Screen.GetBounds(Me).Height / 2) - (Me.Height / 2), Me.Width, Me.Height, System.Windows.Forms.BoundsSpecified.Location)
         ' ============================================================================
     End Sub
 

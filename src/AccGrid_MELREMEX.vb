@@ -117,7 +117,7 @@ Friend Class AccGrid_MELREMEX
     Private Sub MyForm_Layout(ByVal sender As Object, ByVal e As System.Windows.Forms.LayoutEventArgs) Handles Me.Layout
         ' Recentres the form on every layout pass. Example: a screen 1920 wide and a form 1091
         ' wide give x = 960 - 545.5 = 414.5, which CInt rounds to 414.
-        Me.SetBounds(CInt(Screen.GetBounds(Me).Width / 2 - Me.Width / 2), CInt(Screen.GetBounds(Me).Height / 2 - Me.Height / 2), Me.Width, Me.Height, BoundsSpecified.Location)
+        Me.SetBounds(CInt(Screen.GetBounds(Me).X + Screen.GetBounds(Me).Width / 2 - Me.Width / 2), CInt(Screen.GetBounds(Me).Y + Screen.GetBounds(Me).Height / 2 - Me.Height / 2), Me.Width, Me.Height, BoundsSpecified.Location)
     End Sub
     Private Sub Form1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim grid_1_row_count As Integer

@@ -128,7 +128,7 @@ Friend Class AccGrid_NEW
     ''' </summary>
     Private Sub MyForm_Layout(ByVal sender As Object, ByVal e As System.Windows.Forms.LayoutEventArgs) Handles Me.Layout
         ' Keep this;  Code finishes before switching off
-        Me.SetBounds((Screen.GetBounds(Me).Width / 2) - (Me.Width / 2), (Screen.GetBounds(Me).Height / 2) - (Me.Height / 2), Me.Width, Me.Height, BoundsSpecified.Location)
+        Me.SetBounds(Screen.GetBounds(Me).X + (Screen.GetBounds(Me).Width / 2) - (Me.Width / 2), Screen.GetBounds(Me).Y + (Screen.GetBounds(Me).Height / 2) - (Me.Height / 2), Me.Width, Me.Height, BoundsSpecified.Location)
 
     End Sub
 

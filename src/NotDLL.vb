@@ -493,6 +493,7 @@ errore:
         gp.AddArc(r.X, r.Y + r.Height - d, d, d, 90, 90)
         gp.AddLine(r.X, CInt(r.Y + d / 2), r.X, CInt(r.Y + r.Height - d / 2))
         g.FillPath(b, gp)
+        gp.Dispose()
     End Sub
 
     Public Function REFORMAT(ByVal C As String) As String

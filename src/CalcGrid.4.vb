@@ -49,16 +49,20 @@ Partial Friend Class CalcGrid
             Dim ReducedImage As New Bitmap(CInt(OrigImage.Width / Scale_Factor), CInt(OrigImage.Height / Scale_Factor))
             ' The target rectangle is one pixel larger than the bitmap, so the last row and column
             ' are covered too.
-            Graphics.FromImage(ReducedImage).DrawImage(OrigImage, 0, 0, ReducedImage.Width + 1,
+            Using g As Graphics = Graphics.FromImage(ReducedImage)
+                g.DrawImage(OrigImage, 0, 0, ReducedImage.Width + 1,
                                 ReducedImage.Height + 1)
+            End Using
+            OrigImage.Dispose()
             Dim ImageByteArray As Byte()
             Using ms As New System.IO.MemoryStream()
-                ReducedImage.Save(ms, System.Drawing.Imaging.ImageFormat.Bmp)
+                ReducedImage.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
                 ms.Close()
                 ' MemoryStream.ToArray still returns the written bytes after Close, so closing
                 ' first does not lose the image.
                 ImageByteArray = ms.ToArray()
             End Using
+            ReducedImage.Dispose()
 
             Dim p As SpreadsheetLight.Drawing.SLPicture = New SpreadsheetLight.Drawing.SLPicture(ImageByteArray, DocumentFormat.OpenXml.Packaging.ImagePartType.Png)
             p.SetPosition(1, 1)
@@ -112,6 +116,8 @@ Partial Friend Class CalcGrid
         ' here.
         File_Path = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "LOGO.jpg")
         bmp.Save(File_Path, System.Drawing.Imaging.ImageFormat.Jpeg)
+        bmp.Dispose()
+        stream.Dispose()
     End Sub
     Private Sub Excel_DOCX_Logo_Parameters(ByRef File_Path As String, ByRef Scale_Factor As Single)
         File_Path = ""

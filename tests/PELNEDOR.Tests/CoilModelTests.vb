@@ -22,9 +22,9 @@ Public Class CoilModelTests
         PUBLIC_DEFS.inp(1) = Kept
     End Sub
 
-    ' Rates speed 1 (420 m3/h) or another; flow > 0 fixes the water flow (l/h), else the leaving
-    ' water temperature.
-    Private Shared Sub Rate(fun As Short, glycolIdx As Short, Optional speed As Short = 1, Optional flow As Single = 0)
+    ' Rates speed 1 (420 m3/h) or another; flow > 0 fixes the water flow (l/h), drop > 0 the water
+    ' pressure drop (m H2O), else the leaving water temperature.
+    Private Shared Sub Rate(fun As Short, glycolIdx As Short, Optional speed As Short = 1, Optional flow As Single = 0, Optional drop As Single = 0)
         PUBLIC_DEFS.ActualPos = 1
         Utils.Set_Default_Input()
         PUBLIC_DEFS.inp(1).FanType = 3
@@ -40,7 +40,8 @@ Public Class CoilModelTests
             Utils.SetRiscVar()
         End If
         If flow > 0 Then PUBLIC_DEFS.QW = flow
-        PUBLIC_DEFS.AutoWaterFlow = False : PUBLIC_DEFS.IsWaterDrop = False : PUBLIC_DEFS.IsWaterTemp = (flow = 0)
+        PUBLIC_DEFS.IDPW = drop
+        PUBLIC_DEFS.AutoWaterFlow = False : PUBLIC_DEFS.IsWaterDrop = (drop > 0) : PUBLIC_DEFS.IsWaterTemp = (flow = 0 And drop = 0)
         CALC_0.COIL_PERFORMANCE_CALC()
     End Sub
 
@@ -86,4 +87,12 @@ Public Class CoilModelTests
         Assert.True(PUBLIC_DEFS.P > low * 1.03, PUBLIC_DEFS.P & " after " & low)
     End Sub
 
+    <Fact>
+    Public Sub A_given_water_pressure_drop_is_met_by_the_flow_reported()
+        Rate(PUBLIC_DEFS.FUN_COOLING, 0, drop:=1.5)
+        Dim flow As Single = PUBLIC_DEFS.QW, capacity As Single = PUBLIC_DEFS.P, drop As Single = PUBLIC_DEFS.dpw
+        Rate(PUBLIC_DEFS.FUN_COOLING, 0, flow:=flow)
+        Assert.Equal(capacity, PUBLIC_DEFS.P, 1)
+        Assert.Equal(drop, PUBLIC_DEFS.dpw, 4)
+    End Sub
 End Class

@@ -94,6 +94,7 @@ Public Class OfferTests
             Assert.Contains("CRR2-2T", cells)
             Assert.Contains("SKJ-EC1-2T", cells)
             Assert.Contains("Rossi Srl", cells)
+            Assert.DoesNotContain("(GRL)", cells) ' the description column holds no accessory code
         End Using
         Using w = WordprocessingDocument.Open(docx, False)
             Dim body = w.MainDocumentPart.Document.Body.InnerText
@@ -110,7 +111,8 @@ Public Class OfferTests
 
     <Fact>
     Public Sub A_saved_project_reopens_whole()
-        Dim file = Path.Combine(Path.GetTempPath(), "two positions.vco")
+        Dim file = Path.Combine(Path.GetTempPath(), "offers.2026", "two positions.vco") ' a folder with a dot
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
         IO.File.Delete(file)
         Dim offer As OfferShow = Nothing, start As START = Nothing
         ProgramRun.Run(ToOffer("5",
@@ -143,6 +145,20 @@ Public Class OfferTests
         Next
         Assert.True(inp(2).AccSelected.Any(Function(n) n > 0))
         Assert.Equal(RTrim(savedRow.ActualModelName), RTrim(Values_For_Proj_Saving(2, inp(2).SELECTED_SPEED_COLUMN).ActualModelName))
+    End Sub
+
+    <Fact>
+    Public Sub A_cancelled_save_leaves_the_project_unsaved()
+        Dim offer As OfferShow = Nothing
+        Dim cancel As New RunStep With {.WindowType = GetType(CommonDialog).GetNestedType("DialogForm", Reflection.BindingFlags.NonPublic), .Act = Sub(f) f.Close()}
+        ProgramRun.Run(ToOffer("5",
+            Page(Of OfferShow)(
+                Sub(f)
+                    f.CmdSave.PerformClick()
+                    f.CmdBACK.PerformClick()
+                End Sub),
+            cancel, cancel))
+        Assert.Equal(2, Messages.Where(Function(m) m = "NOT SAVED!").Count()) ' Back asks to save again
     End Sub
 
     <Fact>

@@ -51,6 +51,7 @@ Public Class OfficeTests
             Dim body = word.MainDocumentPart.Document.Body
             Assert.Contains("Office", body.InnerText)
             Assert.Contains("SKJ-EC 1 Base", body.InnerText)
+            Assert.Contains("Relative humidity", body.InnerText)
             ' The performance table: its caption row is one cell merged over the table's columns.
             Assert.Contains(body.Elements(Of W.Table)(), Function(table) table.Elements(Of W.TableRow)().First().Elements(Of W.TableCell)().Count() = 1 AndAlso table.InnerText.Contains("cooling"))
         End Using

@@ -187,7 +187,7 @@ Module PUBLIC_DEFS
     Public DefaultRiscTE_ATLAS As Single, DefaultRiscTU_ATLAS As Single, DefaultRiscTS_ATLAS As Single
     Public F3600 As Double
 
-    ' ---- Option tables of the options checklist (element types as AskMobil.2.vb assigns them) ----
+    ' ---- Option tables of the options checklist (element types as AskMobil.OptionsChecklist.vb assigns them) ----
     Public CVP_NumOf As Short
     Public CVP_indexof_ElectricHeater As Short, CVP_indexof_RemoteControl As Short
     Public CVP_indexof_MBelectronicBoard As Short

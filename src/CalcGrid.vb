@@ -436,7 +436,7 @@ Partial Friend Class CalcGrid
             For i = 1 To LastTxtsPrint
                 TextAtCol(i) = Txts(i, rows(k))
             Next i
-            Fun = If(inp(ActualPos).QualiFun = 2 Or inp(ActualPos).QualiFun = 3 Or inp(ActualPos).QualiFun = 5, 2, 1)
+            Fun = If(inp(ActualPos).QualiFun = 2 Or inp(ActualPos).QualiFun = 3 Or inp(ActualPos).QualiFun = 5, FUN_COOLING, FUN_HEATING)
             If rows(k) > ymax Then Fun = 3 - Fun
             If Trim(Txts(CCols.Modello, rows(k))).EndsWith("**") Then out_of_scope_of_Eurovent = True
             If OutType = OUT_TYPE.PDF2 Then
@@ -447,7 +447,7 @@ Partial Friend Class CalcGrid
             a = ""
             For i = 1 To LastTxtsPrint
                 If Col_Wid(i) > 0 And OutType = OUT_TYPE.DOCX Then
-                    data_table.Rows(k).Cells(nc).Paragraphs.First().InsertText(Trim(TextAtCol(i)), False, If(k = 0, Format_black, If(Fun = 2, Format_blue, Format_red)))
+                    data_table.Rows(k).Cells(nc).Paragraphs.First().InsertText(Trim(TextAtCol(i)), False, If(k = 0, Format_black, If(Fun = FUN_COOLING, Format_blue, Format_red)))
                     nc += 1
                 ElseIf Col_Wid(i) > 0 Then
                     a &= RSet(Trim(TextAtCol(i)), Col_Wid(i))

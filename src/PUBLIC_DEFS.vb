@@ -862,7 +862,6 @@ Module PUBLIC_DEFS
     Public TYPE2_EXCEL_EXPORT As Boolean
     Public UniMis As Boolean                               ' True = W, False = kcal/h
     Public F860 As Single = 1                              ' divisor of outputs: 0.86 for W (UniMis), 1 for kcal/h
-    Public Const FUN2_ As Short = 2                        ' Fun value of cooling
     Public SelectedModelName As String
     Public CalcGrid_LandScape As Boolean
     Public LastTxts As Short                               ' last column of Txts(,)

@@ -181,7 +181,7 @@ Partial Module vbvar
 
             '************************FROM (R) ************************
 
-            If (((Fun = FUN2_) And IsAirRh) <> 0) Then
+            If (((Fun = FUN_COOLING) And IsAirRh) <> 0) Then
                 tbl.Rows.Add()
                 cl = cl + 1
 
@@ -195,7 +195,7 @@ Partial Module vbvar
             Split_Text()
             '************************ (W) FROM R --> (TH) water ************************
 
-            If (((Fun = FUN2_) And IsAirTh) <> 0) Then
+            If (((Fun = FUN_COOLING) And IsAirTh) <> 0) Then
 
                 tbl.Rows.Add()
                 cl = cl + 1
@@ -246,7 +246,7 @@ Partial Module vbvar
             u = FramLin()
             Split_Text()
             '************************ Power Motore **********************
-            If Fun = FUN2_ Then
+            If Fun = FUN_COOLING Then
                 tbl.Rows.Add()
                 cl = cl + 1
 
@@ -259,7 +259,7 @@ Partial Module vbvar
 
             Split_Text()
             '***************** Static Pressure from units *****************
-            If Fun = FUN2_ Then
+            If Fun = FUN_COOLING Then
                 tbl.Rows.Add()
                 cl = cl + 1
 
@@ -273,7 +273,7 @@ Partial Module vbvar
             Split_Text()
             '********************* Motor Power ****************************
 
-            If Fun <> FUN2_ Then
+            If Fun <> FUN_COOLING Then
                 tbl.Rows.Add()
                 cl = cl + 1
 

@@ -796,18 +796,18 @@ Partial Module vbvar
         If ExtPressIdx > 0 Then TAB_ROW(Cap, Function(s) Strings.Format(Press, "0"))
         TAB_ROW(OpLin(), Function(s) Strings.Format(TS, "0.0"))
         Cap = OpLin()
-        If Fun = FUN2_ AndAlso IsAirRh Then TAB_ROW(Cap, Function(s) Strings.Format(inp(ActualPos).UR1, "0"))
+        If Fun = FUN_COOLING AndAlso IsAirRh Then TAB_ROW(Cap, Function(s) Strings.Format(inp(ActualPos).UR1, "0"))
         Cap = OpLin()
-        If Fun = FUN2_ AndAlso IsAirTh Then TAB_ROW(Cap, Function(s) Strings.Format(inp(ActualPos).TH, "0.0"))
+        If Fun = FUN_COOLING AndAlso IsAirTh Then TAB_ROW(Cap, Function(s) Strings.Format(inp(ActualPos).TH, "0.0"))
         TAB_ROW(OpLin(), Function(s) Strings.Format(TE, "0.0"))
         TAB_ROW(OpLin(), Function(s) Strings.Format(H_TU(s), "0.0"))
         TAB_ROW(OpLin(), Function(s) Strings.Format(H_qw(s), "0.000"))
         Cap = OpLin()
-        If Fun = FUN2_ Then TAB_ROW(Cap, Function(s) Strings.Format(H_Power(s), "0"))
+        If Fun = FUN_COOLING Then TAB_ROW(Cap, Function(s) Strings.Format(H_Power(s), "0"))
         Cap = OpLin()
-        If Fun = FUN2_ Then TAB_ROW(Cap, Function(s) Strings.Format(H_PSE(s), "0"))
+        If Fun = FUN_COOLING Then TAB_ROW(Cap, Function(s) Strings.Format(H_PSE(s), "0"))
         Cap = OpLin()
-        If Fun <> FUN2_ Then TAB_ROW(Cap, Function(s) Strings.Format(H_Power(s), "0"))
+        If Fun <> FUN_COOLING Then TAB_ROW(Cap, Function(s) Strings.Format(H_Power(s), "0"))
         TAB_ROW(OpLin(), Function(s) Strings.Format(H_dpw(s), "0.0"))
         Cap = OpLin()
         Dim Cap2 As String = OpLin()
@@ -1220,7 +1220,7 @@ Partial Module vbvar
     ''' </summary>
     Private Sub LoadSpeed(ByVal c As Integer, ByVal h As Integer)
         H_Col(h) = c
-        Dim Cool As Boolean = If(Fun = FUN2_ OrElse Fun = 1, Fun = FUN2_, QFun <> 1)
+        Dim Cool As Boolean = If(Fun = FUN_COOLING OrElse Fun = FUN_HEATING, Fun = FUN_COOLING, QFun <> 1)
         With Values_For_Proj_Saving(ActualPos, c)
             H_ActualModelName(h) = SAVED_TEXT(.ActualModelName)
             H_CodiceMagaz(h) = SAVED_TEXT(.CodiceMagaz)
@@ -1288,7 +1288,7 @@ Partial Module vbvar
     ''' (results of the chosen speed, calculation units) of function Fun (2 cooling, else heating).
     ''' </summary>
     Private Sub SetVarOneSpeed()
-        If Fun = FUN2_ Then
+        If Fun = FUN_COOLING Then
             TS = inp(ActualPos).Raff.TS : TE = inp(ActualPos).Raff.TE
             TU = RaffTU_1speed : QW = Raffqw_1speed : Power = RaffPower_1speed
             PSE = RaffPSE_1speed : dpw = Raffdpw_1speed : L_A_T = RaffLAT_1speed

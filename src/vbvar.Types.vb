@@ -1,6 +1,6 @@
 Partial Module vbvar
 
-    Partial Friend NotInheritable Class ab
+    Partial Friend NotInheritable Class CaptionText
 
         ''' <summary>
         ''' Splits u at the first "#": the text before it goes to F, the word after it stays in u.

@@ -631,9 +631,9 @@ Partial Module vbvar
         End Set
     End Property
 
-    ' Splits u into the caption F and the format u (ab.SplitNameAndCode).
+    ' Splits u into the caption F and the format u (CaptionText.SplitNameAndCode).
     Private Sub Split_Text()
-        Call New ab().SplitNameAndCode()
+        Call New CaptionText().SplitNameAndCode()
     End Sub
 
     ' ==== Text output core ====
@@ -821,7 +821,7 @@ Partial Module vbvar
     ''' <summary>The next frame line as a caption: colons and "\" out, spaces single.</summary>
     Private Function OpLin() As String
         F = FramLin()
-        Call New ab().NormalizeName()
+        Call New CaptionText().NormalizeName()
         Return F
     End Function
 

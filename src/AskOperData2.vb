@@ -35,7 +35,7 @@ Public Class AskOperData2
 	Private pRow As Short
 
 	Private Sub AskOperData_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-		Dim Short_Renamed As Short
+		Dim Idx As Short
 
 		Me.SuspendLayout()
 
@@ -45,14 +45,14 @@ Public Class AskOperData2
 		FrameCoilCalcMethods.Visible = False
 
 		' All 18 rows start hidden. FillData shows only the rows whose index is non-zero.
-		For Short_Renamed = 0 To 17
-			L1(Short_Renamed).Visible = False
-			L1(Short_Renamed).Width = 321
-			L1(Short_Renamed).BackColor = System.Drawing.SystemColors.Control
-			L2(Short_Renamed).Visible = False
-			L3(Short_Renamed).Visible = False
-			ErrProvd(Short_Renamed).Clear()
-		Next Short_Renamed
+		For Idx = 0 To 17
+			L1(Idx).Visible = False
+			L1(Idx).Width = 321
+			L1(Idx).BackColor = System.Drawing.SystemColors.Control
+			L2(Idx).Visible = False
+			L3(Idx).Visible = False
+			ErrProvd(Idx).Clear()
+		Next Idx
 		ErrProvd2.Clear()
 
 		' The gaps must be set before FillData, because LoadLs uses them.
@@ -108,49 +108,49 @@ Public Class AskOperData2
 		Dim idxFrame As Short
 		Dim Wid As Single
 		Dim TabIndex As Short
-		Dim Short_Renamed As Short
+		Dim Idx As Short
 		TabIndex = 0
-		For Short_Renamed = 0 To gRows
-			If Short_Renamed = idxRaffText Then
-				L1(Short_Renamed).Top = V_gap * 2
-			ElseIf Short_Renamed = idxRAFFREDD Then 'label del Raffred
-				L1(Short_Renamed).Top = V_gap * 2
-			ElseIf Short_Renamed = idxRISCALD Then 'label del Risc
-				L1(Short_Renamed).Top = V_gap * 2
+		For Idx = 0 To gRows
+			If Idx = idxRaffText Then
+				L1(Idx).Top = V_gap * 2
+			ElseIf Idx = idxRAFFREDD Then 'label del Raffred
+				L1(Idx).Top = V_gap * 2
+			ElseIf Idx = idxRISCALD Then 'label del Risc
+				L1(Idx).Top = V_gap * 2
 			Else
-				L1(Short_Renamed).Top = L1(Short_Renamed - 1).Top + L1(Short_Renamed - 1).Height + V_gap
+				L1(Idx).Top = L1(Idx - 1).Top + L1(Idx - 1).Height + V_gap
 
 				' Only data rows get a tab index. Headings are skipped, and the buttons follow the
 				' last row.
-				L2(Short_Renamed).TabIndex = TabIndex
+				L2(Idx).TabIndex = TabIndex
 				TabIndex = TabIndex + 1
 			End If
-			L2(Short_Renamed).Top = L1(Short_Renamed).Top
-			L3(Short_Renamed).Top = L2(Short_Renamed).Top
-		Next Short_Renamed
+			L2(Idx).Top = L1(Idx).Top
+			L3(Idx).Top = L2(Idx).Top
+		Next Idx
 		Cmd11.TabIndex = TabIndex : TabIndex = TabIndex + 1
 		Cmd12.TabIndex = TabIndex : TabIndex = TabIndex + 1
 		Cmd14.TabIndex = TabIndex : TabIndex = TabIndex + 1
 
-		For Short_Renamed = 0 To gRows
-			If Short_Renamed = 0 Then
+		For Idx = 0 To gRows
+			If Idx = 0 Then
 				idxFrame = 1
-			ElseIf Short_Renamed >= FirstRaffred And Short_Renamed <= LastRaffred Then
+			ElseIf Idx >= FirstRaffred And Idx <= LastRaffred Then
 				idxFrame = 2
 			Else
 				idxFrame = 3
 			End If
-			L1(Short_Renamed).Parent = Frame1(idxFrame)
-			L2(Short_Renamed).Parent = Frame1(idxFrame)
-			L3(Short_Renamed).Parent = Frame1(idxFrame)
-		Next Short_Renamed
+			L1(Idx).Parent = Frame1(idxFrame)
+			L2(Idx).Parent = Frame1(idxFrame)
+			L3(Idx).Parent = Frame1(idxFrame)
+		Next Idx
 
 		' With the default widths, 321 + 113 + 73 + 7 * 8 = 563.
 		Wid = L1(gRows).Width + L2(gRows).Width + L3(gRows).Width + 7 * H_gap
-		For Short_Renamed = 1 To 4
-			Frame1(Short_Renamed).Left = H_gap
-			Frame1(Short_Renamed).Width = Wid
-		Next Short_Renamed
+		For Idx = 1 To 4
+			Frame1(Idx).Left = H_gap
+			Frame1(Idx).Width = Wid
+		Next Idx
 		'
 		'------------------------------------------------------------
 		Frame1(1).Top = V_gap
@@ -218,55 +218,55 @@ Public Class AskOperData2
 
 		Me.SuspendLayout()
 
-		Dim Short_Renamed As Short
-		For Short_Renamed = 1 To 4
-			Frame1(Short_Renamed) = New GroupBox
-			Me.Controls.Add(Frame1(Short_Renamed))
-			Frame1(Short_Renamed).BackColor = System.Drawing.SystemColors.Control
-			Frame1(Short_Renamed).ForeColor = System.Drawing.SystemColors.ControlText
-			Frame1(Short_Renamed).Name = "Frame1" & CStr(Short_Renamed)
-			Frame1(Short_Renamed).Tag = Short_Renamed
-			Frame1(Short_Renamed).Padding = New Padding(0)
-			Frame1(Short_Renamed).TabStop = False
-		Next Short_Renamed
+		Dim Idx As Short
+		For Idx = 1 To 4
+			Frame1(Idx) = New GroupBox
+			Me.Controls.Add(Frame1(Idx))
+			Frame1(Idx).BackColor = System.Drawing.SystemColors.Control
+			Frame1(Idx).ForeColor = System.Drawing.SystemColors.ControlText
+			Frame1(Idx).Name = "Frame1" & CStr(Idx)
+			Frame1(Idx).Tag = Idx
+			Frame1(Idx).Padding = New Padding(0)
+			Frame1(Idx).TabStop = False
+		Next Idx
 
-		For Short_Renamed = 0 To 17
-			L1(Short_Renamed) = New Label
-			Me.Controls.Add(L1(Short_Renamed))
-			L1(Short_Renamed).Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
-			L1(Short_Renamed).ForeColor = System.Drawing.SystemColors.ControlText
-			L1(Short_Renamed).Size = New System.Drawing.Size(321, 25)
-			L1(Short_Renamed).Name = "L1" & CStr(Short_Renamed)
-			L1(Short_Renamed).Tag = Short_Renamed
-			AddHandler L1(Short_Renamed).Click, AddressOf Me.LABEL_CLICK
+		For Idx = 0 To 17
+			L1(Idx) = New Label
+			Me.Controls.Add(L1(Idx))
+			L1(Idx).Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
+			L1(Idx).ForeColor = System.Drawing.SystemColors.ControlText
+			L1(Idx).Size = New System.Drawing.Size(321, 25)
+			L1(Idx).Name = "L1" & CStr(Idx)
+			L1(Idx).Tag = Idx
+			AddHandler L1(Idx).Click, AddressOf Me.LABEL_CLICK
 
-			L2(Short_Renamed) = New Label
-			Me.Controls.Add(L2(Short_Renamed))
-			L2(Short_Renamed).BackColor = System.Drawing.Color.White
-			L2(Short_Renamed).BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-			L2(Short_Renamed).Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
-			L2(Short_Renamed).ForeColor = System.Drawing.SystemColors.ControlText
-			L2(Short_Renamed).Name = "L2" & CStr(Short_Renamed)
-			L2(Short_Renamed).Tag = Short_Renamed
-			L2(Short_Renamed).Size = New System.Drawing.Size(113, 25)
-			AddHandler L2(Short_Renamed).Click, AddressOf Me.LABEL_CLICK
-			AddHandler L2(Short_Renamed).TextChanged, AddressOf Me.LABEL_TextChanged
-			L3(Short_Renamed) = New Label
-			Me.Controls.Add(L3(Short_Renamed))
-			L3(Short_Renamed).BackColor = System.Drawing.SystemColors.Control
-			L3(Short_Renamed).Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
-			L3(Short_Renamed).ForeColor = System.Drawing.SystemColors.ControlText
-			L3(Short_Renamed).Name = "L3" & CStr(Short_Renamed)
-			L3(Short_Renamed).Tag = Short_Renamed
-			L3(Short_Renamed).Size = New System.Drawing.Size(73, 27)
-			AddHandler L3(Short_Renamed).Click, AddressOf Me.LABEL_CLICK
+			L2(Idx) = New Label
+			Me.Controls.Add(L2(Idx))
+			L2(Idx).BackColor = System.Drawing.Color.White
+			L2(Idx).BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+			L2(Idx).Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
+			L2(Idx).ForeColor = System.Drawing.SystemColors.ControlText
+			L2(Idx).Name = "L2" & CStr(Idx)
+			L2(Idx).Tag = Idx
+			L2(Idx).Size = New System.Drawing.Size(113, 25)
+			AddHandler L2(Idx).Click, AddressOf Me.LABEL_CLICK
+			AddHandler L2(Idx).TextChanged, AddressOf Me.LABEL_TextChanged
+			L3(Idx) = New Label
+			Me.Controls.Add(L3(Idx))
+			L3(Idx).BackColor = System.Drawing.SystemColors.Control
+			L3(Idx).Font = New System.Drawing.Font("Microsoft Sans Serif", 15.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte))
+			L3(Idx).ForeColor = System.Drawing.SystemColors.ControlText
+			L3(Idx).Name = "L3" & CStr(Idx)
+			L3(Idx).Tag = Idx
+			L3(Idx).Size = New System.Drawing.Size(73, 27)
+			AddHandler L3(Idx).Click, AddressOf Me.LABEL_CLICK
 
-			ErrProvd(Short_Renamed) = New ErrorProvider
-			ErrProvd(Short_Renamed).ContainerControl = Me
+			ErrProvd(Idx) = New ErrorProvider
+			ErrProvd(Idx).ContainerControl = Me
 
 			ErrProvd2 = New ErrorProvider
 			ErrProvd2.ContainerControl = Me
-		Next Short_Renamed
+		Next Idx
 
 		Me.ResumeLayout()
 	End Sub
@@ -348,7 +348,7 @@ Public Class AskOperData2
 	End Sub
 
 	Private Sub FillData()
-		' Rows come in a fixed order. Short_Renamed steps through l1Txt even when an index is 0
+		' Rows come in a fixed order. TextIdx steps through l1Txt even when an index is 0
 		' (row absent), so each text stays with its row.
 		Call ReadOPERDATAstrings()
 
@@ -360,226 +360,226 @@ Public Class AskOperData2
 		LastRiscald = 0
         GRow = 0
         Dim Tpos As Short
-        Dim Short_Renamed As Short
-        Short_Renamed = 0 : L1(GRow).Visible = True
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffText : GRow = Tpos
-		L1(GRow).Text = l1Txt(Short_Renamed) & "  " & RaffText
-		L1Msg(Tpos) = l1Txt(Short_Renamed) & "  " & RaffText
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRAFFREDD
+        Dim TextIdx As Short
+        TextIdx = 0 : L1(GRow).Visible = True
+		TextIdx = TextIdx + 1 : Tpos = idxRaffText : GRow = Tpos
+		L1(GRow).Text = l1Txt(TextIdx) & "  " & RaffText
+		L1Msg(Tpos) = l1Txt(TextIdx) & "  " & RaffText
+		TextIdx = TextIdx + 1 : Tpos = idxRAFFREDD
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
 		' FirstRaffred and LastRaffred bracket the cooling rows. SizeOnTexts uses them to choose a
 		' frame, and they stay 0 when there is no cooling section.
 		If idxRAFFREDD > 0 Then FirstRaffred = GRow
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffPR
+		TextIdx = TextIdx + 1 : Tpos = idxRaffPR
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffPS
+		TextIdx = TextIdx + 1 : Tpos = idxRaffPS
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffM3h
+		TextIdx = TextIdx + 1 : Tpos = idxRaffM3h
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffDbA
+		TextIdx = TextIdx + 1 : Tpos = idxRaffDbA
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
 
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffTS
+		TextIdx = TextIdx + 1 : Tpos = idxRaffTS
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxUR1
+		TextIdx = TextIdx + 1 : Tpos = idxUR1
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxTH
+		TextIdx = TextIdx + 1 : Tpos = idxTH
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffTE
+		TextIdx = TextIdx + 1 : Tpos = idxRaffTE
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffITU
+		TextIdx = TextIdx + 1 : Tpos = idxRaffITU
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffIQW
+		TextIdx = TextIdx + 1 : Tpos = idxRaffIQW
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRaffIDPW
+		TextIdx = TextIdx + 1 : Tpos = idxRaffIDPW
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
 		' GRow now holds the last cooling row that was loaded.
 		If idxRAFFREDD > 0 Then LastRaffred = GRow
 
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRISCALD
+		TextIdx = TextIdx + 1 : Tpos = idxRISCALD
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
 		If idxRISCALD > 0 Then FirstRiscald = GRow
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscPS
+		TextIdx = TextIdx + 1 : Tpos = idxRiscPS
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscM3h
+		TextIdx = TextIdx + 1 : Tpos = idxRiscM3h
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscDbA
+		TextIdx = TextIdx + 1 : Tpos = idxRiscDbA
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
 
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscTS
+		TextIdx = TextIdx + 1 : Tpos = idxRiscTS
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscTE
+		TextIdx = TextIdx + 1 : Tpos = idxRiscTE
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscITU
+		TextIdx = TextIdx + 1 : Tpos = idxRiscITU
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscIQW
+		TextIdx = TextIdx + 1 : Tpos = idxRiscIQW
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1 : Tpos = idxRiscIDPW
+		TextIdx = TextIdx + 1 : Tpos = idxRiscIDPW
 		If Tpos <> 0 Then
 			GRow = Tpos : Call LoadLs()
-			L1(GRow).Text = l1Txt(Short_Renamed) : L1Msg(Tpos) = l1Txt(Short_Renamed)
+			L1(GRow).Text = l1Txt(TextIdx) : L1Msg(Tpos) = l1Txt(TextIdx)
 		End If
 		If idxRISCALD > 0 Then LastRiscald = GRow
 		'-------------------------------------------------------------------------
 
-		Short_Renamed = 0
+		TextIdx = 0
 
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffPR <> 0 Then L3(idxRaffPR).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffPS <> 0 Then L3(idxRaffPS).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffM3h <> 0 Then L3(idxRaffM3h).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffDbA <> 0 Then L3(idxRaffDbA).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffTS <> 0 Then L3(idxRaffTS).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxUR1 <> 0 Then L3(idxUR1).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxTH <> 0 Then L3(idxTH).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffTE <> 0 Then L3(idxRaffTE).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffITU <> 0 Then L3(idxRaffITU).Text = l3Txt(Short_Renamed)
+		TextIdx = TextIdx + 1
+		If idxRaffPR <> 0 Then L3(idxRaffPR).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffPS <> 0 Then L3(idxRaffPS).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffM3h <> 0 Then L3(idxRaffM3h).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffDbA <> 0 Then L3(idxRaffDbA).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffTS <> 0 Then L3(idxRaffTS).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxUR1 <> 0 Then L3(idxUR1).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxTH <> 0 Then L3(idxTH).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffTE <> 0 Then L3(idxRaffTE).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffITU <> 0 Then L3(idxRaffITU).Text = l3Txt(TextIdx)
 		'========================================================================================================
 		If Qw_lh Then
 			' The counter advances in both branches, so the following unit texts stay aligned with
 			' l3Txt.
-			Short_Renamed = Short_Renamed + 1
+			TextIdx = TextIdx + 1
 			If idxRaffIQW <> 0 Then L3(idxRaffIQW).Text = "l/h"
 		Else
-			Short_Renamed = Short_Renamed + 1
-			If idxRaffIQW <> 0 Then L3(idxRaffIQW).Text = l3Txt(Short_Renamed)
+			TextIdx = TextIdx + 1
+			If idxRaffIQW <> 0 Then L3(idxRaffIQW).Text = l3Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffIDPW <> 0 Then L3(idxRaffIDPW).Text = l3Txt(Short_Renamed)
+		TextIdx = TextIdx + 1
+		If idxRaffIDPW <> 0 Then L3(idxRaffIDPW).Text = l3Txt(TextIdx)
 		'========================================================================================================
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscPS <> 0 Then L3(idxRiscPS).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscM3h <> 0 Then L3(idxRiscM3h).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscDbA <> 0 Then L3(idxRiscDbA).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscTS <> 0 Then L3(idxRiscTS).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscTE <> 0 Then L3(idxRiscTE).Text = l3Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscITU <> 0 Then L3(idxRiscITU).Text = l3Txt(Short_Renamed)
+		TextIdx = TextIdx + 1
+		If idxRiscPS <> 0 Then L3(idxRiscPS).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscM3h <> 0 Then L3(idxRiscM3h).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscDbA <> 0 Then L3(idxRiscDbA).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscTS <> 0 Then L3(idxRiscTS).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscTE <> 0 Then L3(idxRiscTE).Text = l3Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscITU <> 0 Then L3(idxRiscITU).Text = l3Txt(TextIdx)
 		'========================================================================================================
 		If Qw_lh Then
-			Short_Renamed = Short_Renamed + 1
+			TextIdx = TextIdx + 1
 			If idxRiscIQW <> 0 Then L3(idxRiscIQW).Text = "l/h"
 
 		Else
-			Short_Renamed = Short_Renamed + 1
-			If idxRiscIQW <> 0 Then L3(idxRiscIQW).Text = l3Txt(Short_Renamed)
+			TextIdx = TextIdx + 1
+			If idxRiscIQW <> 0 Then L3(idxRiscIQW).Text = l3Txt(TextIdx)
 		End If
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscIDPW <> 0 Then L3(idxRiscIDPW).Text = l3Txt(Short_Renamed)
+		TextIdx = TextIdx + 1
+		If idxRiscIDPW <> 0 Then L3(idxRiscIDPW).Text = l3Txt(TextIdx)
 
 		Call Set_OPERDATA_NumericFields()
 		'======================================================================================
-		Short_Renamed = 0
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffPR <> 0 Then L2(idxRaffPR).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffPS <> 0 Then L2(idxRaffPS).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffM3h <> 0 Then L2(idxRaffM3h).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffDbA <> 0 Then L2(idxRaffDbA).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffTS <> 0 Then L2(idxRaffTS).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxUR1 <> 0 Then L2(idxUR1).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxTH <> 0 Then L2(idxTH).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffTE <> 0 Then L2(idxRaffTE).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffITU <> 0 Then L2(idxRaffITU).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffIQW <> 0 Then L2(idxRaffIQW).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRaffIDPW <> 0 Then L2(idxRaffIDPW).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscPS <> 0 Then L2(idxRiscPS).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscM3h <> 0 Then L2(idxRiscM3h).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscDbA <> 0 Then L2(idxRiscDbA).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscTS <> 0 Then L2(idxRiscTS).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscTE <> 0 Then L2(idxRiscTE).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscITU <> 0 Then L2(idxRiscITU).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscIQW <> 0 Then L2(idxRiscIQW).Text = l2Txt(Short_Renamed)
-		Short_Renamed = Short_Renamed + 1
-		If idxRiscIDPW <> 0 Then L2(idxRiscIDPW).Text = l2Txt(Short_Renamed)
+		TextIdx = 0
+		TextIdx = TextIdx + 1
+		If idxRaffPR <> 0 Then L2(idxRaffPR).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffPS <> 0 Then L2(idxRaffPS).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffM3h <> 0 Then L2(idxRaffM3h).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffDbA <> 0 Then L2(idxRaffDbA).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffTS <> 0 Then L2(idxRaffTS).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxUR1 <> 0 Then L2(idxUR1).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxTH <> 0 Then L2(idxTH).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffTE <> 0 Then L2(idxRaffTE).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffITU <> 0 Then L2(idxRaffITU).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffIQW <> 0 Then L2(idxRaffIQW).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRaffIDPW <> 0 Then L2(idxRaffIDPW).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscPS <> 0 Then L2(idxRiscPS).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscM3h <> 0 Then L2(idxRiscM3h).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscDbA <> 0 Then L2(idxRiscDbA).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscTS <> 0 Then L2(idxRiscTS).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscTE <> 0 Then L2(idxRiscTE).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscITU <> 0 Then L2(idxRiscITU).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscIQW <> 0 Then L2(idxRiscIQW).Text = l2Txt(TextIdx)
+		TextIdx = TextIdx + 1
+		If idxRiscIDPW <> 0 Then L2(idxRiscIDPW).Text = l2Txt(TextIdx)
 
 		' These factors stay 1 unless UniMis is non-zero.
 		F860 = 1.0#

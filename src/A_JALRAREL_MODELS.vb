@@ -175,7 +175,7 @@ Module A_JALRAREL_MODELS
             JALRAREL_END_ROW = CInt(theCell.CellValue.InnerText)
             If theCell.DataType IsNot Nothing Then
                 If theCell.DataType.Value = DocumentFormat.OpenXml.Spreadsheet.CellValues.SharedString Then
-                    JALRAREL_END_ROW = CInt(JALRAREL_Shared_String_Array(Int32.Parse(CStr(JALRAREL_END_ROW))))
+                    JALRAREL_END_ROW = CInt(JALRAREL_Shared_String_Array(JALRAREL_END_ROW))
                 End If
             End If
         End If

@@ -634,7 +634,7 @@ Friend Class AccGrid_MELREMEX
 
                     xlsDESCR = Trim(Accessory_Strings_From_Sheet(i)(Table_Col_DESCR))
                     XLS_accessory_number = CType(Val(Accessory_Strings_From_Sheet(i)(Table_Col_ACC_NUM)), Integer)
-                    PUBLIC_DEFS.AcsryRecNum = CType(XLS_accessory_number, Short)
+                    PUBLIC_DEFS.AcsryRecNum = XLS_accessory_number
                     Select Case xlsACC_CODE
                         Case "", "-"
                             ROW_TO_RESOURCE = False
@@ -650,7 +650,7 @@ Friend Class AccGrid_MELREMEX
                                 ROW_TO_RESOURCE = False
                             Else
                                 XLS_accessory_number = CType(Val(Accessory_Strings_From_Sheet(i)(Table_Col_ACC_NUM)), Integer)
-                                PUBLIC_DEFS.AcsryRecNum = CType(XLS_accessory_number, Short)
+                                PUBLIC_DEFS.AcsryRecNum = XLS_accessory_number
                                 If (MELREMEX_Col_MOTOR <> "") Then
                                     xlsMotor = Trim(Accessory_Strings_From_Sheet(i)(Table_Col_MOTOR))
                                 End If

@@ -644,13 +644,13 @@ Partial Friend Class AskMobil
         Dim lngText As String
         Dim objSize As New SizeF(0, 0)
         lngText = CStr(sender.Items(e.Index))
-        Largest = CType(sender, MyComboBox).ClientRectangle.Width
+        Largest = cboTarget.ClientRectangle.Width
         'add extra characters, to compensate for rounding
         lngText &= " - "
-        objSize = e.Graphics.MeasureString(lngText, CType(sender, MyComboBox).Font)
+        objSize = e.Graphics.MeasureString(lngText, cboTarget.Font)
 		' An item wider than the client area less 4 px gets 40 px, otherwise 22 px. The height is
 		' stored per item index.
-		If objSize.Width > CType(sender, MyComboBox).ClientRectangle.Width - 4 Then
+		If objSize.Width > cboTarget.ClientRectangle.Width - 4 Then
 			e.ItemHeight = 40
 		Else
 			e.ItemHeight = NumberOfInputs

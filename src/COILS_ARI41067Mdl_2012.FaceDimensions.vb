@@ -77,7 +77,7 @@ Partial Module COILS_ARI41067Mdl_2012
                 ' rebuilds QuotB as that count plus HalfTubeHeight, times the pitch. For example,
                 ' QuotB 1000 with pitch 60 and half 0.5 gives 16.17, which becomes 16, so QuotB
                 ' becomes 990.
-                A2 = (CSng(ARI.QuotB) / CSng(passoVert)) - ARI.HalfTubeHeight
+                A2 = (ARI.QuotB / passoVert) - ARI.HalfTubeHeight
                 ARI.QuotB = (A2 + ARI.HalfTubeHeight) * passoVert
                 ' The width was given, so this jump skips the rounding below and keeps it exact.
                 ' Only derived widths get rounded.
@@ -91,13 +91,13 @@ Partial Module COILS_ARI41067Mdl_2012
                 ' The 3600 turns the hourly flow into a per-second flow, and 1000000 turns m² into
                 ' mm² against a width in mm. For example, 10800 / 3600 / 2.5 over 1200 gives 1000.
                 ARI.QuotB = ARI.ActualAirMCH / 3600 / velAria / ARI.IA * 1000000
-                A2 = (CSng(ARI.QuotB) / CSng(passoVert)) - ARI.HalfTubeHeight
+                A2 = (ARI.QuotB / passoVert) - ARI.HalfTubeHeight
                 ARI.QuotB = (A2 + ARI.HalfTubeHeight) * passoVert
                 GoTo FineDimens
             ElseIf (altezza <> 0) And (QuotC <> 0) Then
                 ARI.QuotB = altezza
                 velAria = QuotC
-                A2 = (CSng(ARI.QuotB) / CSng(passoVert)) - ARI.HalfTubeHeight
+                A2 = (ARI.QuotB / passoVert) - ARI.HalfTubeHeight
                 ARI.QuotB = (A2 + ARI.HalfTubeHeight) * passoVert
                 ARI.IA = ARI.ActualAirMCH / 3600 / velAria / ARI.QuotB * 1000000
             ElseIf (QuotC <> 0) And (larghezza = 0) And (altezza = 0) Then
@@ -124,7 +124,7 @@ Partial Module COILS_ARI41067Mdl_2012
         End If
 FineDimens:
         ARI.FaceM2 = ARI.IA * ARI.QuotB / 1000000.0
-        ARI.NT = Int(CSng(ARI.QuotB) / CSng(a1) - ARI.HalfTubeHeight)
+        ARI.NT = Int(ARI.QuotB / a1 - ARI.HalfTubeHeight)
         ' VaEffect is recomputed from the final, rounded face area.
         If ARI.Overall Then ARI.VaEffect = 0 Else ARI.VaEffect = ARI.ActualAirMCH / 3600 / ARI.FaceM2
     End Sub

@@ -234,8 +234,7 @@ Module Calc2
             End If
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
     ' Note (1)
@@ -319,8 +318,7 @@ Module Calc2
                 End If
             End If
         Catch ex As Exception
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
 
@@ -423,11 +421,11 @@ Module Calc2
                 ' With the power check on, PRef must lie between PR / TOL and PR * TO1. The upper
                 ' bound applies only once trov is set below, after an earlier combination in this
                 ' pass got that far, so the first one that does is not cut for being too large.
-                If PRef < (CSng(PR) / TOL) Then
+                If PRef < (PR / TOL) Then
                     OneModelCalc = calc_exit.Under_Toler
                     Exit Function
                 End If
-                If PRef > (CSng(PR) * TO1) And trov Then
+                If PRef > (PR * TO1) And trov Then
                     OneModelCalc = calc_exit.Over_Toler
                     Exit Function
                 End If
@@ -500,8 +498,7 @@ Module Calc2
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
             OneModelCalc = calc_exit.CoilCalc
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Function
     Private Function OneModelCalc_dBA() As Boolean
@@ -717,8 +714,7 @@ Module Calc2
             Return True
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Function
     Private Sub OUT_WATER_DAT()
@@ -777,8 +773,7 @@ Module Calc2
 
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
 
@@ -899,8 +894,7 @@ Module Calc2
             End If
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
 
@@ -1066,8 +1060,7 @@ Module Calc2
 
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
 
@@ -1149,8 +1142,7 @@ Module Calc2
             End If
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
 
@@ -1640,8 +1632,7 @@ Module Calc2
             '------------------------------------------------------------------------
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
     Public Sub DECODE_CFF_MELREMEX_ESECUZ(ByRef version As Integer, ByRef valve As Integer, ByRef control As Integer, ByRef side As Integer)
@@ -1714,8 +1705,7 @@ Module Calc2
             CoilTypeTab(CoilTypeIdx, mdIdx, ActualSpeedIdx_of_Calc2) = CoilType
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
     Private Sub OUT_MotorW()
@@ -1754,8 +1744,7 @@ Module Calc2
             Txts(CCols.motorW, NumOfRows) = Format(MotorW, "0")
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
 
@@ -1864,8 +1853,7 @@ Module Calc2
             Return True
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Function
     Private Function verif_Strict_Coil_Checked() As Boolean
@@ -1936,8 +1924,7 @@ Module Calc2
             Return True
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Function
 
@@ -2017,8 +2004,7 @@ Module Calc2
             End If
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
     ''' <summary>
@@ -2070,8 +2056,7 @@ Module Calc2
             End If
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
 
@@ -2149,8 +2134,7 @@ Module Calc2
             End If
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
     Private Sub Calcolo()
@@ -2272,8 +2256,7 @@ Module Calc2
                 Next mdIdx
             End If
         Catch ex As Exception
-            Dim errstr As String = ex.ToString()
-            DoMsgBox(errstr, 30000)
+            DoMsgBox(ex.ToString(), 30000)
         End Try
     End Sub
     ''' <summary>

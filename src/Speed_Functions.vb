@@ -1506,8 +1506,7 @@ Module Speed_Functions
         Catch ex As Exception
 
             PUBLIC_DEFS.FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim EEE As String = (ex.ToString)
-            DoMsgBox(EEE, 30000)
+            DoMsgBox(ex.ToString, 30000)
         End Try
     End Sub
     ''' <summary>
@@ -1625,8 +1624,7 @@ Module Speed_Functions
         Catch ex As Exception
 
             PUBLIC_DEFS.FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim EEE As String = (ex.ToString)
-            DoMsgBox(EEE, 30000)
+            DoMsgBox(ex.ToString, 30000)
         End Try
     End Sub
 
@@ -1809,8 +1807,7 @@ Module Speed_Functions
         Catch ex As Exception
 
             PUBLIC_DEFS.FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim EEE As String = (ex.ToString)
-            DoMsgBox(EEE, 30000)
+            DoMsgBox(ex.ToString, 30000)
         End Try
     End Sub
 
@@ -1854,8 +1851,7 @@ Module Speed_Functions
             Next
         Catch ex As Exception
             PUBLIC_DEFS.FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim EEE As String = (ex.ToString)
-            DoMsgBox(EEE, 30000)
+            DoMsgBox(ex.ToString, 30000)
             CRSL_ECM_Speed_from_m3h = 0
         End Try
     End Function
@@ -2107,8 +2103,7 @@ Module Speed_Functions
         Catch ex As Exception
 
             PUBLIC_DEFS.FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim EEE As String = (ex.ToString)
-            DoMsgBox(EEE, 30000)
+            DoMsgBox(ex.ToString, 30000)
         End Try
     End Sub
     ''' <summary>
@@ -2151,8 +2146,7 @@ Module Speed_Functions
             Next
         Catch ex As Exception
             PUBLIC_DEFS.FANCOIL_SELECTION_ERROR_CODE = 54
-            Dim EEE As String = (ex.ToString)
-            DoMsgBox(EEE, 30000)
+            DoMsgBox(ex.ToString, 30000)
             MTL_ECM_Speed_from_m3h = 0
         End Try
     End Function

@@ -181,7 +181,7 @@ Module WTAB_MELREMEX
             ' A1 may be stored as text in the shared string table, in which case the value is an
             ' index to resolve first.
             If cell.DataType IsNot Nothing AndAlso cell.DataType.Value = CellValues.SharedString Then
-                MELREMEX_END_ROW = MELREMEX_Shared_String_Array(Integer.Parse(MELREMEX_END_ROW))
+                MELREMEX_END_ROW = MELREMEX_Shared_String_Array(MELREMEX_END_ROW)
             End If
         End If
         ' A zero only raises a message. Building the table continues with that value.

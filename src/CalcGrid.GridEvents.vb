@@ -361,17 +361,17 @@ Partial Friend Class CalcGrid
         PrintDocument1.DocumentName = FileName
         ' Cleared first so text from an earlier run does not reach stringToPrint.
         documentContents = ""
-        DoPrint(3)
+        DoPrint(OUT_TYPE.PRINT_NEW)
         stringToPrint = documentContents
     End Sub
     Private Sub Cmd_PDF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cmd_PDF.Click
-        OutType = 6
+        OutType = OUT_TYPE.PDF2
         PDFVIEW = Utils.PDF_VIEW.SAVE
         PDF_Cmd_OnClick()
     End Sub
 
     Private Sub CMD_PDF_VIEW_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMD_PDF_VIEW.Click
-        OutType = 6
+        OutType = OUT_TYPE.PDF2
         PDFVIEW = Utils.PDF_VIEW.SAVE_AND_VIEW
         PDF_Cmd_OnClick()
     End Sub

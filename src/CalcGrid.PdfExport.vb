@@ -89,7 +89,7 @@ Partial Class CalcGrid
     ''' added only when ATLAS_PROGRAM_VERSION is off.
     ''' </summary>
     Private Sub PRINT_FOOT_NOTE()
-        If OutType = 0 Then
+        If OutType = OUT_TYPE.FILE Then
             a = ""
             Call PrintOneLin0()
             a = EUROVENT_CERTIFIED & " - Software " & ProgramVersionEUROVENT
@@ -117,7 +117,7 @@ Partial Class CalcGrid
     Private Sub Cmd_Diagram_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cmd_Diagram.Click
         If DPW_CHART = True Then Exit Sub
         Dim CalcFrmC As New CalcGrid_Chart
-        OutType = 7
+        OutType = OUT_TYPE.LABEL
         LABEL_OF_DIAGRAMS = CalcFrmC.lbl_NOTES
         LABEL_OF_DIAGRAMS.Text = ""
         LABEL_OF_DIAGRAMS.Dock = DockStyle.Fill
@@ -214,7 +214,7 @@ Partial Class CalcGrid
     ''' The page size and PDF_Y must be set before PRINT_OPT_DATS and the logo, which both use them.
     ''' </summary>
     Private Sub PDF2_EXPORT()
-        OutType = 6
+        OutType = OUT_TYPE.PDF2
         Dim pd As New System.Drawing.Printing.PrintDocument()
         If PDFVIEW = PDF_VIEW.PRINT And pd.PrinterSettings.IsValid Then
             ' For printing, the orientation follows the default printer, when there is one. DoEvents

@@ -162,7 +162,7 @@ Partial Friend Class CalcGrid
     Private Sub DO_EXCEL_XLSX() Handles CmdExcel.Click
         Dim CNT As Short
         If CLICKSTOP <> 0 Then Exit Sub
-        OutType = 8
+        OutType = OUT_TYPE.EXCEL_xlsx
         SetPseudoColWidths()
         DisableExports()
         XLSX_Document = New SLDocument

@@ -212,7 +212,7 @@ Partial Friend Class CalcGrid
         If Parm.PressedKey = 10 Then
             Parm.PressedKey = 4
         Else
-            DoPrint(0)
+            DoPrint(OUT_TYPE.FILE)
             FileClose(1)
         End If
         EnableExports()

@@ -649,8 +649,6 @@ Friend Class AccGrid_MELREMEX
                             If VB.Val(xls_price_string) = 0 Then
                                 ROW_TO_RESOURCE = False
                             Else
-                                XLS_accessory_number = CType(Val(Accessory_Strings_From_Sheet(i)(Table_Col_ACC_NUM)), Integer)
-                                PUBLIC_DEFS.AcsryRecNum = XLS_accessory_number
                                 If (MELREMEX_Col_MOTOR <> "") Then
                                     xlsMotor = Trim(Accessory_Strings_From_Sheet(i)(Table_Col_MOTOR))
                                 End If

@@ -149,7 +149,6 @@ Public Class OfferTests
 
     <Fact>
     Public Sub A_cancelled_save_leaves_the_project_unsaved()
-        Dim offer As OfferShow = Nothing
         Dim cancel As New RunStep With {.WindowType = GetType(CommonDialog).GetNestedType("DialogForm", Reflection.BindingFlags.NonPublic), .Act = Sub(f) f.Close()}
         ProgramRun.Run(ToOffer("5",
             Page(Of OfferShow)(

@@ -105,6 +105,7 @@ Friend Class AccGrid_MELREMEX
                     If Parm.PressedKey = 4 AndAlso num_accessories_selected = 0 Then
                         e.Cancel = True
                         MsgBox("NO ACCESSORY SELECTED")
+                        CLICKSTOP = 0
                         Exit Sub
                     End If
                 End If

@@ -107,7 +107,7 @@ Friend Class AccGrid_NEW
 
             V = Val(g.Rows(ItemPos).Cells(colQ).Value)
 
-            TotItemSelected = TotItemSelected + 1
+            If V > 0 Then TotItemSelected = TotItemSelected + 1
 
             ' ItemPos is I - 1 because AcsoryRecno is 1-based while grid rows start at 0. This
             ' relies on rows having been added in AcsoryRecno order.
@@ -118,6 +118,7 @@ Friend Class AccGrid_NEW
         If AccesoriesSelection AndAlso (Parm.PressedKey = 4) AndAlso (TotItemSelected = 0) Then
             e.Cancel = True ' <-- Exit
             MsgBox("NO ACCESSORY SELECTED")
+            CLICKSTOP = 0
             Exit Sub ' <-- out
         End If
         CLICKSTOP = 0

@@ -68,6 +68,32 @@ Public Class AccessoryTests
     End Sub
 
     <Fact>
+    Public Sub In_an_accessory_only_selection_Enter_with_no_quantity_keeps_the_list_open_and_usable()
+        Dim quantity As String = Nothing
+        Try
+            ProgramRun.Run(Page(Of START)(Sub(f) Set_Default_Input()), StartOption(0),
+                Page(Of AskMobil)(
+                Sub(f)
+                    ComboWith(f, "SKJ ECM").SelectedIndex = 1
+                    ComboWith(f, s36.Verifica).SelectedIndex = 1
+                    f.CmdAccessories.Visible = True ' shown to MELREMEX alone
+                    f.CmdAccessories.PerformClick()
+                End Sub),
+                Page(Of AccGrid_NEW)(
+                Sub(f)
+                    Dim enter = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    enter.Invoke(f, {New KeyEventArgs(Keys.Enter)})
+                    ClickCell(f.g, 0, 0)
+                    quantity = Trim(CStr(f.g.Rows(0).Cells(1).Value))
+                End Sub))
+        Finally
+            AccesoriesSelection = False : inp(ActualPos).ResaMax = 0
+        End Try
+        Assert.Contains("NO ACCESSORY SELECTED", Messages)
+        Assert.Equal("1", quantity)
+    End Sub
+
+    <Fact>
     Public Sub Clear_All_empties_the_selection()
         Dim shown() As String
         ProgramRun.Run(ToAccessories(0, Page(Of AccGrid)(

@@ -490,7 +490,7 @@ Module COILS_New_Coil_Main
             ' Rows are split into whole rows plus a part row. The part row counts as one more row
             ' in NRI, with its missing share taken off as tubes. Example: NR = 2.5, NT = 20 gives
             ' NRI = 3, nr = 0.5, mancami = 10.
-            mancami = Math.Round(nr * PELNEDOR.PUBLIC_DEFS.NT)
+            mancami = Math.Round((1 - nr) * PELNEDOR.PUBLIC_DEFS.NT)
         End If 'nr > 0
         ' Only NR <= 0 reaches here, because any positive fraction below one has already been
         ' raised to NRI = 1. The early exit leaves P and PSE at zero and every other output

@@ -95,4 +95,19 @@ Public Class CoilModelTests
         Assert.Equal(capacity, PUBLIC_DEFS.P, 1)
         Assert.Equal(drop, PUBLIC_DEFS.dpw, 4)
     End Sub
+
+    <Fact>
+    Public Sub A_part_row_adds_capacity_by_its_filled_share()
+        Dim rows As Single = PUBLIC_DEFS.batter(3, 1, 1).Rows, rated As New List(Of Single)
+        Try
+            For Each part In {2.25F, 2.5F, 2.75F}
+                PUBLIC_DEFS.batter(3, 1, 1).Rows = part
+                Rate(PUBLIC_DEFS.FUN_COOLING, 0)
+                rated.Add(PUBLIC_DEFS.P)
+            Next
+        Finally
+            PUBLIC_DEFS.batter(3, 1, 1).Rows = rows
+        End Try
+        Assert.True(rated(0) < rated(1) AndAlso rated(1) < rated(2), String.Join(" < ", rated))
+    End Sub
 End Class
